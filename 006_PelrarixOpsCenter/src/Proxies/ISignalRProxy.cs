@@ -1,0 +1,7 @@
+namespace Pelrarix.OpsCenter.Proxies
+{
+    public interface ISignalRProxy
+    {
+        bool Connect();
+    }
+}

@@ -1,0 +1,7 @@
+namespace Pelrarix.OpsCenter.Proxies
+{
+  internal class LoginInfo
+  {
+    public string ApiKey { get; set; }
+  }
+}

@@ -1,0 +1,9 @@
+namespace Pelrarix.OpsCenter.Resources
+{
+    public enum ListType
+    {
+        Blacklist,
+        Whitelist,
+        All
+    }
+}

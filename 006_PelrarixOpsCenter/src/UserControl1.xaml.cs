@@ -1,0 +1,9 @@
+using System.Windows;
+
+namespace Pelrarix.OpsCenter
+{
+    public interface IPelrarixControl
+    {
+        event RoutedEventHandler Loaded;
+    }
+}

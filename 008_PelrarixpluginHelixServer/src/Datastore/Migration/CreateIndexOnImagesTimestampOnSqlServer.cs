@@ -1,0 +1,18 @@
+using FluentMigrator;
+using FluentMigrator.Runner.Extensions;
+
+using Pelrarix.Core.Datastore.Migration.Framework;
+
+namespace Pelrarix.plugin.HelixServer.Datastore.Migration
+{
+   [Migration(26)]
+   public class CreateIndexOnImagesTimestampOnSqlServer : PelrarixMigrationBase
+   {
+      protected override void MainDbUpgrade()
+      {
+         IfDatabase( "sqlserver" )
+            .Create.Index().OnTable( "Images" ).WithOptions().NonClustered().OnColumn( "Timestamp" ).Ascending().WithOptions()
+            .Include( "Protected" );
+      }
+   }
+}

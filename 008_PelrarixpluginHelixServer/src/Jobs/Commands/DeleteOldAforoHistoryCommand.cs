@@ -1,0 +1,9 @@
+using Pelrarix.Core.Messaging.Commands;
+
+namespace Pelrarix.plugin.HelixServer.Jobs.Commands
+{
+	public class DeleteOldAforoHistoryCommand : Command
+	{
+	
+	}
+}

@@ -1,0 +1,8 @@
+using Pelrarix.Core.Messaging.Commands;
+
+namespace Pelrarix.plugin.HelixServer.Jobs.Commands
+{
+    public class DeleteOldPlatesCommand : Command
+    {
+    }
+}

@@ -1,0 +1,9 @@
+using Nancy.Bootstrapper;
+
+namespace Pelrarix.plugin.HelixServer.Nancy.Extensions.Pipelines
+{
+    public interface IRegisterNancyPipeline 
+    {
+        void Register(IPipelines pipelines);
+    }
+}

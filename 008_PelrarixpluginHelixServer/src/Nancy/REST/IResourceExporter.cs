@@ -1,0 +1,7 @@
+namespace Pelrarix.plugin.HelixServer.Nancy.REST
+{
+	public interface IResourceExporter
+	{
+		string GetTempFolder();
+	}
+}

@@ -1,0 +1,8 @@
+namespace Pelrarix.plugin.HelixServer.Owin
+{
+    public interface IHostController
+    {
+        void StartServer();
+        void StopServer();
+    }
+}

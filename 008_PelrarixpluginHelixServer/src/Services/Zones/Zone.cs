@@ -1,0 +1,33 @@
+using System.Collections.Generic;
+using Pelrarix.Core.Datastore;
+
+namespace Pelrarix.plugin.HelixServer.Services.Zones
+{
+	public class Zone : NoDeleteModelBase
+	{
+		public string Name { get; set; }
+
+		public List<int> ScheduleIds { get; set; }
+		
+        public int ParentZoneId { get; set; }
+
+		public bool InheritSchedules { get; set; }
+
+		public List<int> UserIds { get; set; }
+
+		public bool SpeedAlarm { get; set; }
+
+		public int SpeedLimit { get; set; }
+
+		public bool ProwlingAlarm { get; set; }
+
+		public bool KamikazeAlarm { get; set; }
+
+		public int ProwlingTimesDetected { get; set; }
+
+		public int ProwlingMinutes { get; set; }
+
+		public string TownCode { get; set; }
+
+	}
+}

@@ -1,0 +1,26 @@
+using System;
+using Microsoft.AspNet.SignalR.Infrastructure;
+using Newtonsoft.Json.Serialization;
+
+namespace Pelrarix.plugin.HelixServer.SignalR
+{
+    public class SignalRContractResolver : IContractResolver
+    {
+        private readonly System.Reflection.Assembly assembly;
+        private readonly IContractResolver camelCaseContractResolver;
+        private readonly IContractResolver defaultContractSerializer;
+
+        public SignalRContractResolver()
+        {
+            defaultContractSerializer = new DefaultContractResolver();
+            camelCaseContractResolver = new CamelCasePropertyNamesContractResolver();
+            assembly = typeof (Connection).Assembly;
+        }
+
+        public JsonContract ResolveContract(Type type)
+        {
+            if (type.Assembly.Equals(assembly)) return defaultContractSerializer.ResolveContract(type);
+            return camelCaseContractResolver.ResolveContract(type);
+        }
+    }
+}

@@ -1,0 +1,17 @@
+using Pelrarix.Core.Datastore;
+
+namespace Pelrarix.plugin.Actuators
+{
+    public class Actuator : ModelBase
+    {
+        public string Description { get; set; }
+        public string Type { get; set; }
+        public string IP { get; set; }
+        public int Port { get; set; }
+        public string User { get; set; }
+        public string Password { get; set; }
+        public int Channel { get; set; }
+        public int State { get; set; }
+        public int Period { get; set; }
+    }
+}

@@ -1,0 +1,1 @@
+Imports System.Drawing.Drawing2D

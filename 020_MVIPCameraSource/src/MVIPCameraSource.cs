@@ -101,7 +101,6 @@ namespace MVIPCameraSource {
         }
         
         public void Dispose() {
-            this.Finalize();
             System.GC.SuppressFinalize(this);
         }
     }
@@ -111,7 +110,7 @@ namespace MVIPCameraSource {
     [ClassInterface(ClassInterfaceType.None)]
     [Guid("6936D0E3-2723-4501-AF75-2876CF3A4E2C")]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class CMVIPCameraSourceClass : IMVIPCameraSource, CMVIPCameraSource, IMVFilterEvents_Event, IMVIPCameraSource2, IMVIPCameraSource3 {
+    public partial class CMVIPCameraSourceClass : IMVIPCameraSource, CMVIPCameraSource, IMVFilterEvents_Event, IMVIPCameraSource2, IMVIPCameraSource3 {
         
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern int GetSocketState();

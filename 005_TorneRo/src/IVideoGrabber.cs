@@ -5,7 +5,7 @@ namespace TorneRo
     public interface IVideoGrabber : IDisposable
     {
         Int32 Fps { get; }
-        void GetLastFrame(ref VideoFrame other);
+        Boolean GetLastFrame(ref VideoFrame other);
 
 
         Boolean Load(VideoSourceData sourceData);

@@ -32,6 +32,7 @@ namespace SollaRix
         private readonly object _locker = new object();
 
         private long _maxFrameRate=100;
+        private double _nextFrameTime;
 
         private readonly Logger _logger;
 
@@ -108,7 +109,7 @@ namespace SollaRix
 
             if (_filterGraph != null)
             {
-                Marshal.ReleaseComObject(_filterGraph);
+                if (Marshal.IsComObject(_filterGraph)) Marshal.ReleaseComObject(_filterGraph);
                 _filterGraph = null;
             }
 
@@ -132,7 +133,7 @@ namespace SollaRix
             }
             finally
             {
-                if (sourceBase != null)
+                if (sourceBase != null && Marshal.IsComObject(sourceBase))
                 {
                     Marshal.ReleaseComObject(sourceBase);
                 }
@@ -188,9 +189,9 @@ namespace SollaRix
             }
             finally
             {
-                if (sampleGrabber != null)
+                if (sampleGrabber != null && Marshal.IsComObject(sampleGrabber))
                     Marshal.ReleaseComObject(sampleGrabber);
-                if (nullRendererBase != null)
+                if (nullRendererBase != null && Marshal.IsComObject(nullRendererBase))
                     Marshal.ReleaseComObject(nullRendererBase);
             }
         }
@@ -263,9 +264,9 @@ namespace SollaRix
             }
             finally
             {
-                if (captureFilterBase != zalvinorMjpegFilterBase && captureFilterBase != null)
+                if (captureFilterBase != zalvinorMjpegFilterBase && captureFilterBase != null && Marshal.IsComObject(captureFilterBase))
                     Marshal.ReleaseComObject(captureFilterBase);
-                if (zalvinorMjpegFilterBase != null)
+                if (zalvinorMjpegFilterBase != null && Marshal.IsComObject(zalvinorMjpegFilterBase))
                     Marshal.ReleaseComObject(zalvinorMjpegFilterBase);
             }
             return true;
@@ -295,7 +296,7 @@ namespace SollaRix
             }
             finally
             {
-                if (sampleGrabber != null)
+                if (sampleGrabber != null && Marshal.IsComObject(sampleGrabber))
                     Marshal.ReleaseComObject(sampleGrabber);
             }
             return true;
@@ -316,13 +317,13 @@ namespace SollaRix
                     _latencyMeter.Start();
                 }
 
-                if (_latencyMeter.ElapsedMilliseconds < (1.0/_maxFrameRate)*1000 - 50)
+                // Frame n may pass from n/fps ms on; a late frame moves the schedule, at most one period back
+                var now = _latencyMeter.Elapsed.TotalMilliseconds;
+                if (now < _nextFrameTime)
                 {
                     return;
                 }
-
-                _latencyMeter.Reset();
-                _latencyMeter.Start();
+                _nextFrameTime = Math.Max(_nextFrameTime, now - 1000.0 / _maxFrameRate) + 1000.0 / _maxFrameRate;
 
                 //get Time in nanoseconds
                 var sw = _zalvinorGrabber.GetCurrentFrame(out var time);
@@ -332,6 +333,15 @@ namespace SollaRix
                 var nowInMilliseconds = DateTime.Now.Ticks/10000;
 
                 var b = _zalvinorGrabber.VideoHeader.BmiHeader;
+
+                // DirectShow pads RGB24 rows to 4 bytes; a frame holds Width*3 bytes a row
+                var stride = (b.Width * 3 + 3) & ~3;
+                if (_zalvinorGrabber.Subtype == MediaSubType.RGB24 && stride != b.Width * 3)
+                {
+                    var packed = new byte[b.Width * 3 * b.Height];
+                    for (var y = 0; y < b.Height; y++) Buffer.BlockCopy(sw, y * stride, packed, y * b.Width * 3, b.Width * 3);
+                    sw = packed;
+                }
             
                 _fpsNumFrames++;
                 if ((nowInMilliseconds - _t0Fps) > PERIOD_CALCULATE_FPS)
@@ -356,7 +366,7 @@ namespace SollaRix
         #region interface IVideoGrabber implementation
         public int Fps { get; private set; }
 
-        public void GetLastFrame(ref VideoFrame other)
+        public bool GetLastFrame(ref VideoFrame other)
         {
             lock (_locker)
             {
@@ -366,6 +376,7 @@ namespace SollaRix
                 }else{
                     other.IsValid = false;
                 }
+                return other.IsValid;
             }
         }
 
@@ -406,12 +417,12 @@ namespace SollaRix
             }
             else if (sourceData is CameraBaslerAceData aceData)
             {
-                return Load(sourceData.StreamType, EnumStreamProtocol.DEFAULT, string.Empty, string.Empty,
+                return Load(sourceData.StreamType, EnumStreamProtocol.OTHER, string.Empty, string.Empty,
                     string.Empty, 80, 640, 480, 0, false, 1000, aceData.CameraId);
             }
             else if (sourceData is CameraUEyeData ueYeData)
             {
-                return Load(sourceData.StreamType, EnumStreamProtocol.DEFAULT, string.Empty, string.Empty,
+                return Load(sourceData.StreamType, EnumStreamProtocol.OTHER, string.Empty, string.Empty,
                     string.Empty, 80, 640, 480, 0, false, 1000, ueYeData.CameraId);
             }
             else if (sourceData is CameraIPData ipData)

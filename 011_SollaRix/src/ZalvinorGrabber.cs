@@ -78,7 +78,7 @@ namespace SollaRix
                     // Get Buffer from the IMediaSample interface
 
                     if (len <= 0) return 0;
-                    if (_myImage == null || _sizeArray < len)
+                    if (_myImage == null || _sizeArray != len)
                     {
                         _myImage = new byte[len];
                         _sizeArray = len;
@@ -119,7 +119,7 @@ namespace SollaRix
                     // Resize our buffer appropiately
 
                     if (bufferLen <= 0) return 0;
-                    if (_myImage == null || _sizeArray < bufferLen)
+                    if (_myImage == null || _sizeArray != bufferLen)
                     {
                         _myImage = new byte[bufferLen];
                         _sizeArray = bufferLen;

@@ -8,12 +8,12 @@ namespace SollaRix.VideoData
     {
         public string CameraId { get; set; }
 
-        public CameraUEyeData(string cameraId) : base(EnumSourceType.USB_UEYE)
+        public CameraUEyeData(string cameraId) : base(EnumSourceType.CAMERA_UEYE)
         {
             CameraId = cameraId;
         }
 
-        public CameraUEyeData(CameraUEyeData other) : base(EnumSourceType.USB_UEYE)
+        public CameraUEyeData(CameraUEyeData other) : base(EnumSourceType.CAMERA_UEYE)
         {
             CameraId = other.CameraId;
         }
@@ -103,12 +103,12 @@ namespace SollaRix.VideoData
     {
         public string CameraId { get; set; }
 
-        public CameraBaslerAceData(string cameraId) : base(EnumSourceType.USB_BASLER_ACE)
+        public CameraBaslerAceData(string cameraId) : base(EnumSourceType.CAMERA_BASLER_ACE)
         {
             CameraId = cameraId;
         }
 
-        public CameraBaslerAceData(CameraBaslerAceData other) : base(EnumSourceType.USB_BASLER_ACE)
+        public CameraBaslerAceData(CameraBaslerAceData other) : base(EnumSourceType.CAMERA_BASLER_ACE)
         {
             CameraId = other.CameraId;
         }
@@ -127,12 +127,12 @@ namespace SollaRix.VideoData
     {
         public string Filename { get; set; }
 
-        public VideoFileData(string filename) : base(EnumSourceType.REALTIME)
+        public VideoFileData(string filename) : base(EnumSourceType.VIDEO_FILE)
         {
             Filename = filename;
         }
 
-        public VideoFileData(VideoFileData other) : base(EnumSourceType.REALTIME)
+        public VideoFileData(VideoFileData other) : base(EnumSourceType.VIDEO_FILE)
         {
             Filename = other.Filename;
         }

@@ -463,12 +463,12 @@ Friend Class RunnerSystem
                 If _b_runner_thread_start(runner_ix) = False Then
                     ' A failed runner has already Set its event and returned, so the wait above
                     ' does not hang.
-                    Throw New VaxVideoException("Runner FAILED initializing video thread")
+                    Throw New ZalvinorVideoException("Runner FAILED initializing video thread")
                 End If
                 _numVideoSources += 1
                 AddLog(VaxLogLevel.TraceLevel_max, "Video Runner thread initialized OK ")
             Next
-        Catch ex As VaxVideoException
+        Catch ex As ZalvinorVideoException
             AddLog(VaxLogLevel.TraceLevel_error, "Runner thread initialization failed: " + ex.Message)
             AddLog(VaxLogLevel.TraceLevel_error, "STACK TRACE: " + ex.StackTrace)
             Return False
@@ -481,7 +481,7 @@ Friend Class RunnerSystem
                 _ocr_thread.Start(Nothing)
                 _eventCheckOcrStatus.WaitOne()
                 If _b_ocr_thread_start = False Then
-                    Throw New VaxVideoException("Runner FAILED initializing OCR thread")
+                    Throw New ZalvinorVideoException("Runner FAILED initializing OCR thread")
                 End If
                 AddLog(VaxLogLevel.TraceLevel_max, "OCR Runner thread initialized OK ")
             Catch ex As Exception

@@ -251,21 +251,20 @@ Public Class VideoManager
 
     Private Function VideoStreamFactory(video_data As VideoSourceData) As IVideoSource
         Select Case video_data.StreamType
-            Case EnumSourceType.IPCAMERA, EnumSourceType.OnvifCamera, EnumSourceType.LiveStream,
-                 EnumSourceType.PaloAlto, EnumSourceType.OnssCamera, EnumSourceType.Hikvision
+            Case EnumSourceType.CAMERA_ACTI, EnumSourceType.CAMERA_ARECONT, EnumSourceType.CAMERA_AVIGILON,
+                 EnumSourceType.CAMERA_AXIS, EnumSourceType.CAMERA_BIOSIS, EnumSourceType.CAMERA_BOSCH,
+                 EnumSourceType.CAMERA_DAHUA, EnumSourceType.CAMERA_DIVIOTEC, EnumSourceType.CAMERA_RTSP,
+                 EnumSourceType.CAMERA_HITACHI, EnumSourceType.CAMERA_HIKVISION, EnumSourceType.CAMERA_HONEYWELL,
+                 EnumSourceType.CAMERA_INDIGOVISION, EnumSourceType.CAMERA_LIDERA, EnumSourceType.CAMERA_LUMENERA,
+                 EnumSourceType.CAMERA_MAV_HD, EnumSourceType.CAMERA_MOBOTIX_DUAL, EnumSourceType.CAMERA_MOBOTIX_MONO,
+                 EnumSourceType.CAMERA_MOBOTIX_LEFT, EnumSourceType.CAMERA_MOBOTIX_RIGHT, EnumSourceType.CAMERA_PANASONIC,
+                 EnumSourceType.CAMERA_PELCO, EnumSourceType.CAMERA_SAMSUNG, EnumSourceType.CAMERA_SENTINEL,
+                 EnumSourceType.CAMERA_SONY, EnumSourceType.CAMERA_VACRON, EnumSourceType.CAMERA_VIVOTEK
                 ' The builders create CameraIPData for every type without a dedicated case, so
                 ' these types reach this cast with that data type.
                 Return New CameraIP(CType(video_data, CameraIPData).Clone())
-            Case EnumSourceType.CAMERABASLERACE, EnumSourceType.CAMERA,
-                 EnumSourceType.CAMERADIRECTSHOW, EnumSourceType.VIDEOSOURCE,
-                 EnumSourceType.SCREEN, EnumSourceType.MONITOR,
-                 EnumSourceType.CAMERAIC, EnumSourceType.CAMERAIC2, EnumSourceType.CAMERAIC3,
-                 EnumSourceType.CAMX, EnumSourceType.MVCAMERA, EnumSourceType.CAMERADALSA,
-                 EnumSourceType.VCN, EnumSourceType.CAMERAGENTL, EnumSourceType.LIVECAMERA,
-                 EnumSourceType.CAMERAGENTLEUROMAT, EnumSourceType.CAMERAGENTLGIGE,
-                 EnumSourceType.VIDEOFILE, EnumSourceType.IDIS, EnumSourceType.MYDEA,
-                 EnumSourceType.SIPA, EnumSourceType.BAUMER, EnumSourceType.IMAQ, EnumSourceType.OMRON,
-                 EnumSourceType.CAMERAUEYE, EnumSourceType.CAMERAFLIR
+            Case EnumSourceType.CAMERA_BASLER_ACE, EnumSourceType.VMS_VCN, EnumSourceType.VIDEO_FILE,
+                 EnumSourceType.CAMERA_IDIS, EnumSourceType.CAMERA_UEYE
                 Return New VideoSource(video_data.Clone())
             Case Else
                 ' InitializeVideoSubSystem catches this exception type.

@@ -88,13 +88,13 @@ Public Class VideoSourceBuilder
             End If
 
             Select Case sType.Value
-                Case EnumSourceType.VIDEOFILE
+                Case EnumSourceType.VIDEO_FILE
                     videodata_list(x) = New VideoData.VideoFileData(CStr(hartagval(x)("videofilename")))
-                Case EnumSourceType.CAMERAUEYE
+                Case EnumSourceType.CAMERA_UEYE
                     videodata_list(x) = New VideoData.CameraUEyeData(CStr(hartagval(x)("videoueyecameraid")))
-                Case EnumSourceType.CAMERABASLERACE
+                Case EnumSourceType.CAMERA_BASLER_ACE
                     videodata_list(x) = New VideoData.CameraBaslerAceData(CStr(hartagval(x)("videobasleracecameraid")))
-                Case EnumSourceType.VCN
+                Case EnumSourceType.VMS_VCN
                     Dim vcn_data As New VcnSourceData()
                     ' In 3.0 the UEye id tag also supplies the VCN camera id.
                     vcn_data.CameraId = CStr(hartagval(x)("videoueyecameraid"))
@@ -112,11 +112,11 @@ Public Class VideoSourceBuilder
                     Dim vProt As EnumStreamProtocol
                     Select Case CStr(hartagval(x)("cameraip_streamprotocol"))
                         ' Only exactly "RTSP" or "rtsp" is recognised. Any other spelling, such as
-                        ' "Rtsp", becomes Unknown.
+                        ' "Rtsp", becomes OTHER.
                         Case "RTSP", "rtsp"
-                            vProt = EnumStreamProtocol.RTSP
+                            vProt = EnumStreamProtocol.STREAM_RTSP
                         Case Else
-                            vProt = EnumStreamProtocol.Unknown
+                            vProt = EnumStreamProtocol.OTHER
                     End Select
                     Dim v As New VideoData.CameraIPData(sType, vProt)
 
@@ -213,13 +213,13 @@ Public Class VideoSourceBuilder
             End If
 
             Select Case sType.Value
-                Case EnumSourceType.VIDEOFILE
+                Case EnumSourceType.VIDEO_FILE
                     videodata_list(x) = New VideoData.VideoFileData(CStr(hartagval(x)("videofilename")))
-                Case EnumSourceType.CAMERAUEYE
+                Case EnumSourceType.CAMERA_UEYE
                     videodata_list(x) = New VideoData.CameraUEyeData(CStr(hartagval(x)("videocameraid")))
-                Case EnumSourceType.CAMERABASLERACE
+                Case EnumSourceType.CAMERA_BASLER_ACE
                     videodata_list(x) = New VideoData.CameraBaslerAceData(CStr(hartagval(x)("videocameraid")))
-                Case EnumSourceType.VCN
+                Case EnumSourceType.VMS_VCN
                     Dim vcn_data As New VcnSourceData()
                     vcn_data.CameraId = CStr(hartagval(x)("videocameraid"))
                     vcn_data.FPS = hartagval(x)("cameraip_fps")
@@ -235,9 +235,9 @@ Public Class VideoSourceBuilder
                     ' 3.0.
                     Select Case UCase(CStr(hartagval(x)("cameraip_streamprotocol")))
                         Case "RTSP"
-                            vProt = EnumStreamProtocol.RTSP
+                            vProt = EnumStreamProtocol.STREAM_RTSP
                         Case Else
-                            vProt = EnumStreamProtocol.Unknown
+                            vProt = EnumStreamProtocol.OTHER
                     End Select
 
                     Dim v As New VideoData.CameraIPData(sType, vProt)
@@ -289,13 +289,13 @@ Public Class VideoSourceBuilder
         ' their own case get CameraIPData, as in the file parsers. VCN takes no width, height,
         ' protocol or codec channel.
         Select Case videosource
-            Case EnumSourceType.VIDEOFILE
+            Case EnumSourceType.VIDEO_FILE
                 source_data = New VideoData.VideoFileData(videofilename)
-            Case EnumSourceType.CAMERAUEYE
+            Case EnumSourceType.CAMERA_UEYE
                 source_data = New VideoData.CameraUEyeData(videocameraid)
-            Case EnumSourceType.CAMERABASLERACE
+            Case EnumSourceType.CAMERA_BASLER_ACE
                 source_data = New VideoData.CameraBaslerAceData(videocameraid)
-            Case EnumSourceType.VCN
+            Case EnumSourceType.VMS_VCN
                 Dim v As New VcnSourceData()
 
                 v.FPS = cameraip_fps

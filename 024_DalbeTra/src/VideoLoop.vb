@@ -19,7 +19,7 @@ Public Class VideoLoop
 
   ''' <summary>
   ''' Blocks until the worker has tried to start the video subsystem. Returns False when that start
-  ''' threw VaxVideoException.
+  ''' threw ZalvinorVideoException.
   ''' </summary>
   Public Function initialize(ByVal obj_video As VideoDoc) As Boolean
     _b_runnning = True
@@ -77,7 +77,7 @@ Public Class VideoLoop
                                                                         _ptr_video.CameraPassword, _ptr_video.VideoStreamProtocol, _ptr_video.VideoCodecChannel, True)
     Try
       vsys.InitializeVideoSubSystem(video_data, True)
-    Catch ex As VaxVideoException
+    Catch ex As ZalvinorVideoException
       _b_runnning = False
     End Try
 

@@ -39,7 +39,7 @@ namespace Access_Actuators
             try
             {
                 adamModbus = new AdamSocket();
-                adamModbus.AdamSeriesType = AdamType.Adam26200;
+                adamModbus.AdamSeriesType = AdamType.Adam6200;
                 adamModbus.SetTimeout(5000, 5000, 5000);
                 bResult = adamModbus.Connect(m_szIP, ProtocolType.Tcp, m_iPort);
             }

@@ -1,0 +1,7 @@
+namespace Access_Actuators
+{
+    public interface IAccessActuators
+    {
+        string LastErrorMessage { get; set; }
+    }
+}

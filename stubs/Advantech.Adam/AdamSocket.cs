@@ -44,7 +44,7 @@ namespace Advantech.Adam
             try
             {
                 var pending = _socket.BeginConnect(ip, port, null, null);
-                if (pending.AsyncWaitHandle.WaitOne(_connectTimeout > 0 ? _connectTimeout : -1))
+                if (pending.AsyncWaitHandle.WaitOne(_connectTimeout))
                 {
                     _socket.EndConnect(pending);
                     return true;
@@ -111,7 +111,7 @@ namespace Advantech.Adam
         {
             data = null;
             var answer = _socket.Transact(Request(0x01, startAddress, totalPoint));
-            if (answer[0] != 0x01 || answer.Length < 2 + (totalPoint + 7) / 8)
+            if (answer[0] != 0x01)
                 return false;
             data = new bool[totalPoint];
             for (int i = 0; i < totalPoint; i++)

@@ -247,7 +247,7 @@ namespace MMC
                     RequestTimeout = new TimeSpan(0, 0, 0, 1, 500)
                 };
                 request.Headers.Add("Authorization", $"Token {_TokenId}");
-                request.AddFormUpload("file", "image.jpg", vehicleImage.GetImageBytesAs(VxImage.ImageType.Jpg), "image/jpeg").GetAwaiter().GetResult();
+                request.AddFormUpload("file", "image.jpg", vehicleImage.GetImageBytesAs(VxImage.ImageType.VX_JPEG), "image/jpeg").GetAwaiter().GetResult();
                 var response =  _httpClient.Post<MMCResult>(request).GetAwaiter().GetResult();
                 var result = response.Resource;
                 if (result.status.Equals("SUCCESS", StringComparison.CurrentCultureIgnoreCase))
@@ -270,7 +270,7 @@ namespace MMC
                         try
                         {
                             request_color.AddFormParameter("_regions", final_result.ToDefaultJson()).GetAwaiter().GetResult();
-                            request_color.AddFormUpload("file", "image.jpg", vehicleImage.GetImageBytesAs(VxImage.ImageType.Jpg), "image/jpeg").GetAwaiter().GetResult();
+                            request_color.AddFormUpload("file", "image.jpg", vehicleImage.GetImageBytesAs(VxImage.ImageType.VX_JPEG), "image/jpeg").GetAwaiter().GetResult();
                             var response_color = _httpClient.Post<MMCResult>(request_color).GetAwaiter().GetResult();
                             var result_color = response_color.Resource;
 

@@ -132,8 +132,8 @@ Public Class VxImage
    ''' <summary>
    ''' Creates a video image from JPEG bytes.
    ''' </summary>
-   Public Shared Function vxCreateFromJPEG(ByVal jpeg_bytes() As Byte, ByVal image_width As Integer, ByVal image_height As Integer, ByVal time_stamp As Long, _
-                                           ByVal image_type As ImageType, ByVal num_bytes_reserved As Integer, ByVal bytes_reserved As Byte()) As VxImage
+   Public Shared Function vxCreateFromJPEG(ByVal jpeg_bytes() As Byte, ByVal image_width As Integer, ByVal image_height As Integer, Optional ByVal time_stamp As Long = 0, _
+                                           Optional ByVal image_type As ImageType = ImageType.VX_JPEG, Optional ByVal num_bytes_reserved As Integer = 0, Optional ByVal bytes_reserved As Byte() = Nothing) As VxImage
       Dim xnewImage As VxImage = Nothing
       Try
          xnewImage = VxImageProc.vxCreateFromJPEG(jpeg_bytes, image_width, image_height, time_stamp, image_type)
@@ -151,8 +151,8 @@ Public Class VxImage
    ''' <summary>
    ''' Creates vximage from a full image buffer.
    ''' </summary>
-   Public Shared Function vxCreateFromImage(ByVal full_image() As Byte, ByVal time_stamp As Long, ByVal compression_quality As Integer, ByVal output_image_type As ImageType, _
-                                            ByVal num_bytes_reserved As Integer, ByVal bytes_reserved As Byte()) As VxImage
+   Public Shared Function vxCreateFromImage(ByVal full_image() As Byte, ByVal time_stamp As Long, Optional ByVal compression_quality As Integer = 100, Optional ByVal output_image_type As ImageType = ImageType.VX_JPEG, _
+                                            Optional ByVal num_bytes_reserved As Integer = 0, Optional ByVal bytes_reserved As Byte() = Nothing) As VxImage
       Dim xnewImage As VxImage = Nothing
       Try
          xnewImage = VxImageProc.vxCreateFromImage(full_image, time_stamp, compression_quality, output_image_type)
@@ -187,7 +187,7 @@ Public Class VxImage
       Return xnewImage
    End Function
 
-   Public Shared Function vxCreateFromVideoFrame(ByVal frame As VideoFrame, ByVal compression_quality As Integer, ByVal image_type As ImageType, ByVal num_bytes_reserved As Integer, ByVal bytes_reserved As Byte()) As VxImage
+   Public Shared Function vxCreateFromVideoFrame(ByVal frame As VideoFrame, ByVal compression_quality As Integer, Optional ByVal image_type As ImageType = ImageType.VX_JPEG, Optional ByVal num_bytes_reserved As Integer = 0, Optional ByVal bytes_reserved As Byte() = Nothing) As VxImage
       Dim xnewImage As VxImage
       ' A missing or invalid frame gives Nothing rather than an exception.
       If frame Is Nothing OrElse Not frame.IsValid Then
@@ -202,9 +202,9 @@ Public Class VxImage
    ''' <summary>
    ''' Returns an initialized video image, given size, timestamp, native image rgb_values output type.
    ''' </summary>
-   Public Shared Function vxCreateFromRGB(ByVal rgb_values As Byte(), ByVal image_width As Integer, ByVal image_height As Integer, ByVal time_stamp As Long, _
-                                          ByVal flip_vertically As Boolean, ByVal compression_quality As Integer, ByVal image_type As ImageType, _
-                                          ByVal num_bytes_reserved As Integer, ByVal bytes_reserved As Byte()) As VxImage
+   Public Shared Function vxCreateFromRGB(ByVal rgb_values As Byte(), ByVal image_width As Integer, ByVal image_height As Integer, Optional ByVal time_stamp As Long = 0, _
+                                          Optional ByVal flip_vertically As Boolean = False, Optional ByVal compression_quality As Integer = 100, Optional ByVal image_type As ImageType = ImageType.VX_JPEG, _
+                                          Optional ByVal num_bytes_reserved As Integer = 0, Optional ByVal bytes_reserved As Byte() = Nothing) As VxImage
       Dim xnewImage As VxImage = Nothing
       Try
          xnewImage = VxImageProc.vxCreateFromRGB(rgb_values, image_width, image_height, time_stamp, flip_vertically, compression_quality, image_type)
@@ -250,9 +250,9 @@ Public Class VxImage
    ''' <summary>
    ''' Returns an initialized video image, given size, timestamp, native image grayscale 8bit (all 256 colors) output type.
    ''' </summary>
-   Public Shared Function vxCreateFromGray8(ByVal img_8bpp As Byte(), ByVal image_width As Integer, ByVal image_height As Integer, ByVal time_stamp As Long, ByVal flip_vertically As Boolean, _
-                                            ByVal compression_quality As Integer, ByVal image_type As ImageType, _
-                                            ByVal num_bytes_reserved As Integer, ByVal bytes_reserved As Byte()) As VxImage
+   Public Shared Function vxCreateFromGray8(ByVal img_8bpp As Byte(), ByVal image_width As Integer, ByVal image_height As Integer, Optional ByVal time_stamp As Long = 0, Optional ByVal flip_vertically As Boolean = False, _
+                                            Optional ByVal compression_quality As Integer = 100, Optional ByVal image_type As ImageType = ImageType.VX_JPEG, _
+                                            Optional ByVal num_bytes_reserved As Integer = 0, Optional ByVal bytes_reserved As Byte() = Nothing) As VxImage
       Dim xnewImage As VxImage = Nothing
       Try
          xnewImage = VxImageProc.vxCreateFrom8bpp(img_8bpp, image_width, image_height, time_stamp, flip_vertically, compression_quality, image_type)
@@ -492,7 +492,7 @@ Public Class VxImage
    ''' <summary>
    ''' Given an existing image, return the bytes to a specific image type.
    ''' </summary>
-   Public Function GetImageBytesAs(ByVal image_format As ImageType) As Byte()
+   Public Function GetImageBytesAs(Optional ByVal image_format As ImageType = ImageType.VX_JPEG) As Byte()
       Try
          Select Case _type
             Case ImageType.VX_JPEG

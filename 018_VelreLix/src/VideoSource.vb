@@ -61,9 +61,9 @@ Public Class VideoSource
                     Case VideoFormatGuid.MJPEG
                         Return VxImage.vxCreateFromVideoFrame(_video_frame, 100)
                     Case VideoFormatGuid.Y800
-                        Return VxImage.vxCreateFromVideoFrame(_video_frame, 100, VxImage.ImageType.Grey)
+                        Return VxImage.vxCreateFromVideoFrame(_video_frame, 100, VxImage.ImageType.VX_GRAY8)
                     Case Else
-                        Return VxImage.vxCreateFromVideoFrame(_video_frame, 100, VxImage.ImageType.Rgb)
+                        Return VxImage.vxCreateFromVideoFrame(_video_frame, 100, VxImage.ImageType.VX_RGB)
                 End Select
             End If
         Catch ex As Exception

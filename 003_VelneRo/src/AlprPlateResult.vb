@@ -417,7 +417,7 @@ Public Class AlprPlateResult
             num_chars
             )
 
-        _objReservedData = src_plate._objReservedData
+        _objReservedData = CType(src_plate._objReservedData.Clone(), AlprPlateReservedData)
     End Sub
 
     'Variables/constants we use to speed-up (extract columns from the block with only one acces to extend the string)

@@ -41,9 +41,13 @@ End Enum
 
 ''' <summary>
 ''' Decode casts the received Int32 without validation, so values other than these can appear.
+''' The value travels as an Int32 on the wire and is stored as a number; 3 is the stopped vehicle
+''' in the plate records, so the lateral directions come after it.
 ''' </summary>
 Public Enum TypeVehicleDirection
     UNKNOWN = 0
     GETTING_CLOSER = 1
     GETTING_FARTHER = 2
+    R2L_OUTBOUND = 4
+    L2R_OUTBOUND = 5
 End Enum

@@ -192,7 +192,7 @@ Public MustInherit Class MsgBase
         If (Not vx_image Is Nothing) Then
             data(buffer_start) = _dataParser.TypeToByteArray(Convert.ToInt64(vx_image.GetTimeStamp()))
             ' The JPEG bytes are produced first because slot buffer_start + 1 holds their length.
-            data(buffer_start + 2) = vx_image.GetImageBytesAs(VxImage.ImageType.ITYPE_JPEG)
+            data(buffer_start + 2) = vx_image.GetImageBytesAs(VxImage.ImageType.VX_JPEG)
             data(buffer_start + 1) = _dataParser.TypeToByteArray(Convert.ToInt32(data(buffer_start + 2).Length))
             data(buffer_start + 3) = _dataParser.TypeToByteArray(Convert.ToInt32(vx_image.GetNumBytesReserved))
             If (vx_image.GetNumBytesReserved() = 0) Then

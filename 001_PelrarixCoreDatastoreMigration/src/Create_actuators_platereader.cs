@@ -29,7 +29,7 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 dbcmd.Transaction = trans;
 
-                dbcmd.CommandText = @"SELECT Id,PlateReaderId,ActuatorsId FROM HelixPlateReaders";
+                dbcmd.CommandText = @"SELECT ""Id"",""PlateReaderId"",""ActuatorsId"" FROM ""HelixPlateReaders""";
                 using (IDataReader reader = dbcmd.ExecuteReader())
                 {
                     while (reader.Read())
@@ -44,7 +44,7 @@ namespace Pelrarix.Core.Datastore.Migration
                             {
                                 dbcmd2.Transaction = trans;
 
-                                dbcmd2.CommandText = @"INSERT INTO ActuatorPlateReader VALUES (@Param1, @Param2)";
+                                dbcmd2.CommandText = @"INSERT INTO ""ActuatorPlateReader"" (""PlateReaderId"", ""ActuatorIds"") VALUES (@Param1, @Param2)";
                                 dbcmd2.AddParameter(@"@Param1", plateReaderType);
                                 dbcmd2.AddParameter(@"@Param2", actuatorIds);
 

@@ -122,7 +122,7 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
-                    $"SELECT Id,{field} FROM {table} ORDER BY Id";
+                    $"SELECT \"Id\",\"{field}\" FROM \"{table}\" ORDER BY \"Id\"";
                 using (var reader = selectCommand.ExecuteReader())
                 {
                     while (reader.Read())
@@ -133,7 +133,7 @@ namespace Pelrarix.Core.Datastore.Migration
                         {
                             updateCommand.Transaction = trans;
                             updateCommand.CommandText =
-                                $"UPDATE {table} SET PlateReaderId = @Param1 WHERE Id = @Param2";
+                                $"UPDATE \"{table}\" SET \"PlateReaderId\" = @Param1 WHERE \"Id\" = @Param2";
                             updateCommand.AddParameter("@Param1", plateReaderId);
                             updateCommand.AddParameter("@Param2", id);
                             updateCommand.ExecuteNonQuery();

@@ -31,7 +31,7 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 cmd.Transaction = trans;
 
-                cmd.CommandText = @"SELECT Id,ActuatorId FROM VaxALPR";
+                cmd.CommandText = @"SELECT ""Id"",""ActuatorId"" FROM ""VaxALPR""";
                 using (IDataReader r = cmd.ExecuteReader())
                 {
                     while (r.Read())
@@ -45,7 +45,7 @@ namespace Pelrarix.Core.Datastore.Migration
                             {
                                 cmdMod.Transaction = trans;
 
-                                cmdMod.CommandText = @"UPDATE  VaxALPR SET ActuatorsId = @Param1 WHERE Id = @Param2";
+                                cmdMod.CommandText = @"UPDATE  ""VaxALPR"" SET ""ActuatorsId"" = @Param1 WHERE ""Id"" = @Param2";
                                 List<int> actuatorList = new List<int>();
                                 actuatorList.Add(actuatorId);
                                 Object actuatorListValue = converter.ToDB(actuatorList);

@@ -28,7 +28,7 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
-                    "SELECT Id,VaxId,Prebuffer,Postbuffer,EnvironmentImagesNumber FROM VaxALPR ORDER BY Id";
+                    "SELECT \"Id\",\"VaxID\",\"Prebuffer\",\"Postbuffer\",\"EnvironmentImagesNumber\" FROM \"VaxALPR\" ORDER BY \"Id\"";
                 using (var reader = selectCommand.ExecuteReader())
                 {
                     while (reader.Read())
@@ -43,7 +43,7 @@ namespace Pelrarix.Core.Datastore.Migration
                         {
                             insertCommand.Transaction = trans;
                             insertCommand.CommandText =
-                                "INSERT INTO PlateReader VALUES (@Param1,@Param2,@Param3,@Param4,@Param5)";
+                                "INSERT INTO \"PlateReader\" VALUES (@Param1,@Param2,@Param3,@Param4,@Param5)";
                             insertCommand.AddParameter("@Param1", vaxId);
                             insertCommand.AddParameter("@Param2", "PCPelrarixReader");
                             insertCommand.AddParameter("@Param3", preBuffer);

@@ -114,7 +114,7 @@ namespace Marr.Data
                         }
                         foreach (var relation in map.Relationships)
                         {
-                            relation.Property.SetValue(entity, relation.CreateLazy(() => new DataMapper(_factory, _connectionString), entity));
+                            relation.Property.SetValue(entity, relation.CreateLazy(() => new DataMapper(_factory, _connectionString) { SqlMode = SqlMode }, entity));
                         }
                         result.Add(entity);
                     }

@@ -201,7 +201,7 @@ namespace Pelrarix.Common.Http
         {
             request.WriteForm();
             var web = (HttpWebRequest)WebRequest.Create(request.Url.Uri);
-            web.Method = request.Method.ToString();
+            web.Method = request.Method.ToString().ToUpperInvariant();
             if (request.RequestTimeout > TimeSpan.Zero) web.Timeout = (int)request.RequestTimeout.TotalMilliseconds;
             foreach (var header in request.Headers)
             {

@@ -30,7 +30,10 @@ namespace Pelrarix.Core.Datastore.Migration
                 dbcmd.Transaction = trans;
 
                 dbcmd.CommandText = @"SELECT ""Id"",""PlateReaderId"",""ActuatorsId"" FROM ""HelixPlateReaders""";
-                using (IDataReader reader = dbcmd.ExecuteReader())
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = dbcmd.ExecuteReader()) rows.Load(source);
+                using (IDataReader reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {

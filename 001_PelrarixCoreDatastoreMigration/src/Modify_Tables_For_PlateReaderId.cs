@@ -123,7 +123,10 @@ namespace Pelrarix.Core.Datastore.Migration
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
                     $"SELECT \"Id\",\"{field}\" FROM \"{table}\" ORDER BY \"Id\"";
-                using (var reader = selectCommand.ExecuteReader())
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = selectCommand.ExecuteReader()) rows.Load(source);
+                using (var reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {

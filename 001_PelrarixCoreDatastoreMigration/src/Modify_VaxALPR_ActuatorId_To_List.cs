@@ -32,7 +32,10 @@ namespace Pelrarix.Core.Datastore.Migration
                 cmd.Transaction = trans;
 
                 cmd.CommandText = @"SELECT ""Id"",""ActuatorId"" FROM ""VaxALPR""";
-                using (IDataReader r = cmd.ExecuteReader())
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = cmd.ExecuteReader()) rows.Load(source);
+                using (IDataReader r = rows.CreateDataReader())
                 {
                     while (r.Read())
                     {

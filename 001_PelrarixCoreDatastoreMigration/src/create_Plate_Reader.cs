@@ -29,7 +29,10 @@ namespace Pelrarix.Core.Datastore.Migration
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
                     "SELECT \"Id\",\"VaxID\",\"Prebuffer\",\"Postbuffer\",\"EnvironmentImagesNumber\" FROM \"VaxALPR\" ORDER BY \"Id\"";
-                using (var reader = selectCommand.ExecuteReader())
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = selectCommand.ExecuteReader()) rows.Load(source);
+                using (var reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {

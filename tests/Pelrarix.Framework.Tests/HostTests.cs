@@ -110,7 +110,7 @@ namespace Pelrarix.Framework.Tests
         }
 
         [Fact]
-        public void Scheduled_task_runs_once_its_interval_has_passed()
+        public void Scheduled_tasks_and_housekeeping_run_once_their_interval_has_passed()
         {
             var before = DateTime.UtcNow;
             var container = Start();
@@ -131,6 +131,10 @@ namespace Pelrarix.Framework.Tests
             Assert.Equal(runs + 1, runsBy("s2"));
             scheduler.Trigger(after.AddSeconds(62));
             Assert.Equal(runs + 1, runsBy("s3"));
+            Assert.DoesNotContain("housekept", Seen.Items);
+            scheduler.Trigger(after.AddDays(1).AddSeconds(1));
+            Assert.Equal(runs + 2, runsBy("s4"));
+            Assert.Contains("housekept", Seen.Items);
         }
 
         [Fact]

@@ -7,6 +7,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using Pelrarix.Common.EnvironmentInfo;
 using Pelrarix.Common.Messaging;
+using Pelrarix.Core.Housekeeping;
 using Pelrarix.Core.Jobs;
 using Pelrarix.Core.LifeCycle;
 using Pelrarix.Core.Messaging.Commands;
@@ -100,6 +101,14 @@ namespace Pelrarix.plugin.FrameworkProbe
         public List<ScheduledTask> GetDefaultTasks()
         {
             return new List<ScheduledTask> { new ScheduledTask { Interval = 1, TypeName = typeof(ProbeScheduledCommand).FullName } };
+        }
+    }
+
+    public class ProbeHousekeeping : IHousekeepingTask
+    {
+        public void Clean()
+        {
+            Seen.Items.Enqueue("housekept");
         }
     }
 }

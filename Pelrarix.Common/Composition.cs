@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.CompilerServices;
 using Ninject;
 using NLog;
 using Pelrarix.Common.Composition;
@@ -61,7 +62,8 @@ namespace Pelrarix.Common.Composition
         public Container(IEnumerable<Assembly> assemblies)
         {
             _types = assemblies.SelectMany(a => a.GetTypes())
-                .Where(t => t.IsClass && !t.IsAbstract && !t.ContainsGenericParameters && !typeof(Delegate).IsAssignableFrom(t))
+                .Where(t => t.IsClass && !t.IsAbstract && !t.ContainsGenericParameters && !typeof(Delegate).IsAssignableFrom(t)
+                            && !t.IsDefined(typeof(CompilerGeneratedAttribute), false))
                 .ToList();
             _kernel.Bind<Logger>().ToMethod(c => LogManager.GetLogger(c.Request.Target?.Member.DeclaringType?.Name ?? "Pelrarix"));
             foreach (var type in _types.Where(t => t.GetInterfaces().Any()))

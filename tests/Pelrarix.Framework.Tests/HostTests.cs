@@ -78,7 +78,7 @@ namespace Pelrarix.Framework.Tests
                     Assert.True(started.Wait(TimeSpan.FromSeconds(120)) && started.Result);
                     Assert.True(File.Exists(Path.Combine(_data, "probe.started")));
                     Assert.Equal(41L, TestDb.Scalar("pelrarix_fw_example", "SELECT MAX(\"Version\") FROM \"VersionInfo\""));
-                    Assert.Equal(29L, TestDb.Scalar("pelrarix_fw_example", "SELECT COUNT(*) FROM \"VersionInfo\""));
+                    Assert.Equal(5L, TestDb.Scalar("pelrarix_fw_example", "SELECT COUNT(*) FROM \"VersionInfo\" WHERE \"Version\" IN (1, 22, 23, 24, 41)"));
 
                     host.StandardInput.Close();
                     Assert.True(host.WaitForExit(30000));

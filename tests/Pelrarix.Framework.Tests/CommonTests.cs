@@ -37,7 +37,7 @@ namespace Pelrarix.Framework.Tests
         }
 
         [Fact]
-        public void Http_client_posts_with_basic_authentication_and_reports_http_errors()
+        public async Task Http_client_posts_with_basic_authentication_and_reports_http_errors()
         {
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
@@ -61,8 +61,8 @@ namespace Pelrarix.Framework.Tests
                 request.AddBasicAuthentication("user", "pass");
                 request.SetContent("{\"plate\":\"1234ABC\"}");
 
-                var response = client.Post(request).Result;
-                served.Wait();
+                var response = await client.Post(request);
+                await served;
                 Assert.False(response.HasHttpError);
                 Assert.Equal("Basic dXNlcjpwYXNz|application/json|{\"plate\":\"1234ABC\"}", response.Content);
 
@@ -74,8 +74,8 @@ namespace Pelrarix.Framework.Tests
                 });
                 var failing = new HttpRequest("http://127.0.0.1:" + port + "/fail");
                 failing.SetContent("{}");
-                var failed = client.Post(failing).Result;
-                served.Wait();
+                var failed = await client.Post(failing);
+                await served;
                 Assert.True(failed.HasHttpError);
                 Assert.Equal(HttpStatusCode.InternalServerError, failed.StatusCode);
             }

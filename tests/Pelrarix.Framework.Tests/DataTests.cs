@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
+using System.Threading.Tasks;
 using FluentMigrator;
 using Marr.Data;
 using Marr.Data.Mapping;
@@ -75,12 +76,12 @@ namespace Pelrarix.Framework.Tests.Data
         }
 
         [Fact]
-        public void Repository_inserts_reads_updates_and_deletes()
+        public async Task Repository_inserts_reads_updates_and_deletes()
         {
             var taken = new DateTime(2020, 5, 1, 10, 30, 0, DateTimeKind.Utc);
             var probe = _repository.Insert(new Probe { Name = "crud", Tags = new List<int> { 1, 2 }, Flag = true, TakenOn = taken });
 
-            var read = _repository.GetAsync(probe.Id).Result;
+            var read = await _repository.GetAsync(probe.Id);
             Assert.Equal(new[] { 1, 2 }, read.Tags);
             Assert.True(read.Flag);
             Assert.Equal(taken, read.TakenOn);
@@ -91,13 +92,13 @@ namespace Pelrarix.Framework.Tests.Data
             _repository.Update(read);
             read.Name = "not written";
             read.Tags = new List<int> { 9 };
-            _repository.SetFieldsAsync(read, p => p.Tags).Wait();
+            await _repository.SetFieldsAsync(read, p => p.Tags);
             var updated = _repository.Get(probe.Id);
             Assert.Equal("crud2", updated.Name);
             Assert.False(updated.Flag);
             Assert.Equal(new[] { 9 }, updated.Tags);
 
-            _repository.DeleteAsync(probe.Id).Wait();
+            await _repository.DeleteAsync(probe.Id);
             Assert.Throws<ModelNotFoundException>(() => _repository.Get(probe.Id));
         }
 
@@ -131,19 +132,19 @@ namespace Pelrarix.Framework.Tests.Data
         }
 
         [Fact]
-        public void Paging_filters_counts_sorts_and_takes_one_page()
+        public async Task Paging_filters_counts_sorts_and_takes_one_page()
         {
             var names = new[] { "page-b", "page-d", "page-a", "page-c", "page-e" };
             foreach (var name in names) Add(name);
 
-            var page = _repository.GetPagedAsync(new PagingSpec<Probe>
+            var page = await _repository.GetPagedAsync(new PagingSpec<Probe>
             {
                 Page = 2,
                 PageSize = 2,
                 SortKey = "name",
                 SortDirection = SortDirection.Descending,
                 FilterExpression = p => p.Name.StrictContains("page-_")
-            }).Result;
+            });
 
             Assert.Equal(5, page.TotalRecords);
             Assert.Equal(new[] { "page-c", "page-b" }, page.Records.Select(p => p.Name));

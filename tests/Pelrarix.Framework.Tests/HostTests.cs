@@ -54,7 +54,7 @@ namespace Pelrarix.Framework.Tests
         }
 
         [Fact]
-        public void Example_starts_the_plugins_beside_it_on_a_migrated_core_database()
+        public async Task Example_starts_the_plugins_beside_it_on_a_migrated_core_database()
         {
             TestDb.Drop("pelrarix_fw_example");
             new ConfigFileProvider(new AppFolderInfo(new StartupContext("data=" + _data))).SetValue("MainDBName", "pelrarix_fw_example");
@@ -75,7 +75,7 @@ namespace Pelrarix.Framework.Tests
                         while ((line = host.StandardOutput.ReadLine()) != null && !line.StartsWith("Started")) { }
                         return line != null;
                     });
-                    Assert.True(started.Wait(TimeSpan.FromSeconds(120)) && started.Result);
+                    Assert.True(await Task.WhenAny(started, Task.Delay(TimeSpan.FromSeconds(120))) == started && await started);
                     Assert.True(File.Exists(Path.Combine(_data, "probe.started")));
                     Assert.Equal(41L, TestDb.Scalar("pelrarix_fw_example", "SELECT MAX(\"Version\") FROM \"VersionInfo\""));
                     Assert.Equal(5L, TestDb.Scalar("pelrarix_fw_example", "SELECT COUNT(*) FROM \"VersionInfo\" WHERE \"Version\" IN (1, 22, 23, 24, 41)"));

@@ -122,8 +122,11 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
-                    $"SELECT Id,{field} FROM {table} ORDER BY Id";
-                using (var reader = selectCommand.ExecuteReader())
+                    $"SELECT \"Id\",\"{field}\" FROM \"{table}\" ORDER BY \"Id\"";
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = selectCommand.ExecuteReader()) rows.Load(source);
+                using (var reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {
@@ -133,7 +136,7 @@ namespace Pelrarix.Core.Datastore.Migration
                         {
                             updateCommand.Transaction = trans;
                             updateCommand.CommandText =
-                                $"UPDATE {table} SET PlateReaderId = @Param1 WHERE Id = @Param2";
+                                $"UPDATE \"{table}\" SET \"PlateReaderId\" = @Param1 WHERE \"Id\" = @Param2";
                             updateCommand.AddParameter("@Param1", plateReaderId);
                             updateCommand.AddParameter("@Param2", id);
                             updateCommand.ExecuteNonQuery();

@@ -52,6 +52,20 @@ namespace Pelrarix.Core.Datastore.Converters
         }
     }
 
+    /// <summary>A Guid kept as its text.</summary>
+    public class GuidConverter : IConverter
+    {
+        public object FromDB(ColumnMap map, object dbValue)
+        {
+            return dbValue == null ? null : (object)Guid.Parse(dbValue.ToString());
+        }
+
+        public object ToDB(object clrValue)
+        {
+            return clrValue?.ToString();
+        }
+    }
+
     /// <summary>Dates are kept in UTC.</summary>
     public class UtcConverter : IConverter
     {
@@ -75,17 +89,22 @@ namespace Pelrarix.Core.Datastore.Extensions
         {
             MapRepository.Instance.RegisterTypeConverter(typeof(bool), new BooleanIntConverter());
             MapRepository.Instance.RegisterTypeConverter(typeof(bool?), new BooleanIntConverter());
+            MapRepository.Instance.RegisterTypeConverter(typeof(Guid), new GuidConverter());
             MapRepository.Instance.RegisterTypeConverter(typeof(DateTime), new UtcConverter());
             MapRepository.Instance.RegisterTypeConverter(typeof(DateTime?), new UtcConverter());
         }
 
-        /// <summary>Maps the model to the table; its properties of list or class types are kept as JSON documents.</summary>
+        /// <summary>
+        /// Maps the model to the table; its properties of list, class or structure types (other than the System ones,
+        /// such as dates) are kept as JSON documents.
+        /// </summary>
         public static EntityMapBuilder<T> RegisterModel<T>(this EntityMapBuilder<T> builder, string tableName)
         {
             foreach (var type in typeof(T).GetProperties().Select(p => p.PropertyType).Distinct())
             {
-                var embedded = !type.IsValueType && type != typeof(string) && type != typeof(byte[])
-                               && !(type.IsGenericType && type.GetGenericTypeDefinition() == typeof(LazyLoaded<>));
+                var embedded = type.IsValueType
+                    ? !type.IsPrimitive && !type.IsEnum && type.Namespace != "System"
+                    : type != typeof(string) && type != typeof(byte[]) && !(type.IsGenericType && type.GetGenericTypeDefinition() == typeof(LazyLoaded<>));
                 if (embedded && !MapRepository.Instance.TypeConverters.ContainsKey(type))
                 {
                     MapRepository.Instance.RegisterTypeConverter(type, new EmbeddedDocumentConverter());

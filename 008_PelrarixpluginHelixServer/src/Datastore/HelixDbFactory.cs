@@ -78,6 +78,13 @@ namespace Pelrarix.plugin.HelixServer.Datastore
 	        try
 	        {
 				database.GetDataMapper().ExecuteNonQuery(string.Format("CREATE USER {0} WITH PASSWORD '{1}'", QuotePostgresIdentifier(dbConn.Username), EscapePostgresLiteral(dbConn.Password)), 30);
+	        }
+	        catch (Exception ee)
+	        {
+		        _logger.Info("User {0} not created: {1}", dbConn.Username, ee.Message);
+	        }
+	        try
+	        {
 				database.GetDataMapper().ExecuteNonQuery(string.Format("CREATE DATABASE {0} WITH OWNER {1}", QuotePostgresIdentifier(dbConn.Database), QuotePostgresIdentifier(dbConn.Username)), 30);
 				adminDatabase.GetDataMapper().ExecuteNonQuery(string.Format(@"CREATE EXTENSION IF NOT EXISTS pg_trgm;"), 30);
 				database.GetDataMapper().ExecuteNonQuery(string.Format(@"ALTER SYSTEM SET MAX_CONNECTIONS = 500"), 30);

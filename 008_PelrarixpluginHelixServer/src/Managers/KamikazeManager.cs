@@ -39,9 +39,9 @@ namespace Pelrarix.plugin.HelixServer.Managers
 
             while (zone != null)
             {
-                if (zone.KamikazeAlarm && plate.Direction != VehicleDirection.Undefined && plate.Direction != VehicleDirection.Stopped)
+                if (zone.KamikazeAlarm && plate.Direction != VehicleDirection.Unknown && plate.Direction != VehicleDirection.Stopped)
                 {
-                    if (camera.ExpectedDirection != VehicleDirection.Undefined && plate.Direction != camera.ExpectedDirection)
+                    if (camera.ExpectedDirection != VehicleDirection.Unknown && plate.Direction != camera.ExpectedDirection)
                     {
                         isKamikaze = true;
                         _eventAggregator.PublishEvent(new KamikazeEvent(plate.Id, zone.Id));

@@ -1,4 +1,3 @@
-using Marr.Data.Parameters;
 using NLog;
 using System;
 using System.Collections.Generic;
@@ -14,8 +13,6 @@ using Pelrarix.Common.Disk;
 using Pelrarix.Common.EnsureThat;
 using Pelrarix.Common.Extensions;
 using Pelrarix.Common.Licensing;
-using Pelrarix.Common.Net;
-using Pelrarix.Common.Potsgres;
 using Pelrarix.Core.Datastore;
 using Pelrarix.Core.Messaging.Commands;
 using Pelrarix.Core.Messaging.Events;
@@ -29,6 +26,8 @@ using Pelrarix.plugin.HelixServer.Services.Cameras;
 using Pelrarix.plugin.HelixServer.Services.HelixConfiguration;
 using Pelrarix.plugin.HelixServer.Services.Images;
 using Pelrarix.plugin.HelixServer.Services.Plates;
+using Image = Pelrarix.plugin.HelixServer.Services.Images.Image;
+using Logger = NLog.Logger;
 using Pelrarix.plugin.HelixServer.Services.Schedules;
 using Pelrarix.plugin.HelixServer.Services.Zones;
 
@@ -124,7 +123,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
 
             if (overlayMessage.IsNotNullOrWhiteSpace())
             {
-                newimage = image.AddOverlay(1, new string[] { overlayMessage }, new Point[1] { new Point(0, 10) }, new Font("Arial", 16), Color.White, Color.Black, 90, VxImage.ImageType.iJPEG);
+                newimage = image.AddOverlay(1, new string[] { overlayMessage }, new Point[1] { new Point(0, 10) }, new Font("Arial", 16), Color.White, Color.Black, 90, VxImage.ImageType.VX_JPEG, null, Color.Empty, 0);
             }
             return newimage;
         }
@@ -150,7 +149,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
 
                     vxImage = DrawOverlay(vxImage, Camera);
 
-                    var imageBytes = vxImage.GetImageBytesAs(VxImage.ImageType.iJPEG);
+                    var imageBytes = vxImage.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
                     image = await _imageService.AddAsync(image).ConfigureAwait(false);
 
                     image = await SaveImage(imageBytes, image).ConfigureAwait(false);
@@ -189,7 +188,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
             {
                 if (plate.ImageOcr != null)
                 {
-                    var cameraOCR = cameras.Where(c => c.Type == CameraType.VehicleRoi && (c.RoiId == plate.RoiId || c.RoiId == 0)).SingleOrDefault();
+                    var cameraOCR = cameras.Where(c => c.Type == CameraType.Reader && (c.RoiId == plate.RoiId || c.RoiId == 0)).SingleOrDefault();
 
                     if (cameraOCR != null)
                     {
@@ -248,7 +247,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                 }
 
                 // Only process the ANPR type of camara
-                var camera = cameras.Where(c => c.Type == CameraType.VehicleRoi && (c.RoiId == Plate.RoiId || c.RoiId == 0)).SingleOrDefault();
+                var camera = cameras.Where(c => c.Type == CameraType.Reader && (c.RoiId == Plate.RoiId || c.RoiId == 0)).SingleOrDefault();
                 if (camera == null)
                 {
                     _logger.Error("No Reader camara defined for Id: {0}, RoiId: {1}", PlateReaderId, Plate.RoiId);
@@ -258,7 +257,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                 // Ignore the image
                 if (camera.ReportType == ReportType.Freeflow && !Plate.Signaled ||
                     camera.ReportType == ReportType.Signaled && Plate.Signaled ||
-                    camera.ReportType == ReportType.FreeflowAndSignaled)
+                    camera.ReportType == ReportType.Both)
                 {
                     var images = await SavePlateImages(Plate, cameras).ConfigureAwait(false);
 
@@ -280,7 +279,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                         Confidence = (int)Plate.GlobalConfidence,
                         Country = Plate.PlateCountry,
                         OriginalCountry = Plate.PlateCountry,
-                        Direction = Plate.VehicleDirection,
+                        Direction = (VehicleDirection)Plate.VehicleDirection,
                         PlateNumber = Plate.PlateNumber,
                         OriginalPlateNumber = Plate.PlateNumber,
                         Speed = (int)Plate.VehicleSpeed,
@@ -581,7 +580,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                         plateRect.Inflate(8, 8);
 
                         // Load source image
-                        var tempImageOCR = VxImage.vxCreateFromImage(imageBytes, 0L, 90, VxImage.ImageType.iJPEG);
+                        var tempImageOCR = VxImage.vxCreateFromImage(imageBytes, 0L, 90, VxImage.ImageType.VX_JPEG);
 
                         // Contract rectangle not to get out of image
                         plateRect.Intersect(new Rectangle(0, 0, tempImageOCR.Width, tempImageOCR.Height));
@@ -599,7 +598,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                         }
 
                         // Get the bytes of the region
-                        imageBytes = plateImage.GetImageBytesAs(VxImage.ImageType.iJPEG);
+                        imageBytes = plateImage.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
 
                         if (imageBytes == null)
                         {

@@ -2,7 +2,6 @@ using Pelrarix.plugin.HelixServer.Nancy.REST;
 using Pelrarix.plugin.HelixServer.Services.Audits;
 
 using System.IO;
-using Pelrarix.plugin.HelixServer.Nancy.ResourceMappers;
 using System;
 using System.Threading.Tasks;
 using LinqKit;

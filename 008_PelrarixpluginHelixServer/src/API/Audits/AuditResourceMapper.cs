@@ -19,7 +19,7 @@ namespace Pelrarix.plugin.HelixServer.API.Audits
 
                     Action = model.Action,
                     Details = model.Details,
-                    Failed = model.Result != AuditResult.Success,
+                    Failed = model.Result != MethodResult.OK,
                     SourceAddress = model.SourceAddress,
                     Timestamp = model.Timestamp,
                     UserId = model.UserId

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Pelrarix.plugin.HelixServer.Nancy.Authentication;
 using FluentValidation;
 using FluentValidation.Validators;
 using Pelrarix.plugin.HelixServer.Nancy.REST;

@@ -12,7 +12,6 @@ using NLog;
 using Pelrarix.Core.Datastore;
 using Pelrarix.plugin.HelixServer.Nancy.Extensions;
 using Pelrarix.plugin.HelixServer.Services.Audits;
-using Pelrarix.plugin.HelixServer.Services.Events;
 using Pelrarix.plugin.HelixServer.Services.Lists;
 
 namespace Pelrarix.plugin.HelixServer.API.Lists

@@ -12,7 +12,6 @@ using Nancy.Security;
 using Newtonsoft.Json;
 using NLog;
 using Npgsql;
-using Pelrarix.plugin.HelixServer.Core;
 using Pelrarix.plugin.HelixServer.Nancy.Extensions;
 using Pelrarix.plugin.HelixServer.Nancy.REST;
 using Pelrarix.plugin.HelixServer.Services.Audits;

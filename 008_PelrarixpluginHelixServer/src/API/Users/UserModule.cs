@@ -191,7 +191,7 @@ namespace Pelrarix.plugin.HelixServer.API.Users
                     Helix6User originalContextUser = (Helix6User) Context.CurrentUser;
                     if (originalContextUser.Id != user.Id)
                     {
-                        throw new ModeUpdateNotAllowedException(typeof(User), user.Id,
+                        throw new ModelUpdateNotAllowedException(typeof(User), user.Id,
                             "Can not modify another user properties");
                     }
                     user.Claims = originalUser.Claims;

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using Pelrarix.Common;
+using Serializer = Pelrarix.Common.Serializer;
 using Pelrarix.Core.Datastore.Converters;
 using Pelrarix.Core.Datastore.Migration.Framework;
 using Pelrarix.plugin.HelixServer.Services.Cameras;

@@ -6,6 +6,6 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
 {
     public interface IAuthenticationService : IUserValidator, IUserMapper
     {
-        Task<bool> IsAuthenticatedAsync(Nancy.NancyContext context);
+        Task<bool> IsAuthenticatedAsync(global::Nancy.NancyContext context);
     }
 }

@@ -57,7 +57,10 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
                 WrongLoginCount = 0,
                 DisabledUntil = null,
                 Audited = user.Audited,
-                Language = user.Language
+                Language = user.Language,
+                UserId = user.UserId,
+                PushbulletApikey = user.PushbulletApikey,
+                PushbulletSelectedDevices = user.PushbulletSelectedDevices
             }).ConfigureAwait(false);
             
             return DbUser;

@@ -8,7 +8,6 @@ using Pelrarix.Core.Datastore;
 using Pelrarix.Core.Datastore.Extensions;
 using Pelrarix.Common.Cache;
 using Pelrarix.Core.Messaging.Events;
-using Pelrarix.Core.Extensions;
 using Pelrarix.Common.Extensions;
 using Pelrarix.Common.Encryption;
 using Pelrarix.plugin.HelixServer.Events;

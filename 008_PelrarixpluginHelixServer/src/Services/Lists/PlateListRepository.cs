@@ -1,5 +1,4 @@
 using Marr.Data;
-using Pelrarix.Core.Extensions;
 using Pelrarix.Core.Datastore;
 using Pelrarix.Core.Messaging.Events;
 using Pelrarix.plugin.HelixServer.Datastore;

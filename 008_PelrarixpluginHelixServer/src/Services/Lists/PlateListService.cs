@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Linq;
 using System.Threading.Tasks;
 using NLog;
-using Pelrarix.Core.Extensions;
 using Pelrarix.Common.Cache;
 using Pelrarix.Common.Extensions;
 using Pelrarix.Core.Datastore;

@@ -14,7 +14,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Plates
 
         Task<List<Plate>> FindByPlateAndCameraIdInGivenTimeAsync(string plateNumber, int entranceCameraId, int maximumSeconds);
         Task<List<Plate>> FindPlatesNotSyncAsync();
-        Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, VehicleDirection[] vehicleDirection);
+        Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, params VehicleDirection[] vehicleDirection);
         List<Plate> FindPrescribedPlates(int prescribedDays);
         Task<List<Plate>> UpdatePendingPlates(string plateNumber, DateTime from, DateTime until, int zoneId, VehicleStatus newStatus);
 

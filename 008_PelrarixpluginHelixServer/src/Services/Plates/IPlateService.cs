@@ -56,7 +56,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Plates
         Task<List<Plate>> FindPlatesNotSyncAsync();
         Task UpdateCapturerAsync(Plate plate);
         Task UpdateCoordsAsync(Plate plate);
-        Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, VehicleDirection[] directions);
+        Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, params VehicleDirection[] directions);
         List<Plate> FindPrescribedPlates(int prescribedDays);
         Task<List<Plate>> UpdatePendingPlates(string plateNumber, DateTime from, DateTime until, int zoneId, VehicleStatus status);
         Task DeletePlateAsync(int id);

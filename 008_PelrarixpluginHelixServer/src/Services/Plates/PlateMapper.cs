@@ -23,7 +23,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Plates
                                      };
 
             alprPlate.TimeStamp = plate.TakenOn.ToLocalTime().Ticks / 10000L;
-            alprPlate.VehicleDirection = plate.Direction;
+            alprPlate.VehicleDirection = (TypeVehicleDirection)plate.Direction;
             alprPlate.VehicleSpeed = plate.Speed;
             alprPlate.VehicleMake = plate.VehicleMaker;
             alprPlate.VehicleModel = plate.VehicleModel;

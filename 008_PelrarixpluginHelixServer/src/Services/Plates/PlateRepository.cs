@@ -36,7 +36,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Plates
             return oldExpression.Extend(newExpression, op);
         }
         
-        public async Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, VehicleDirection[] vehicleDirection)
+        public async Task<int> CountPlatesSinceByCameraAsync(DateTime lastReset, int cameraId, params VehicleDirection[] vehicleDirection)
         {
             var combinedExpression = (Expression<Func<Plate, bool>>)(c => c.CameraId == cameraId && c.TakenOn >= lastReset);
             Expression<Func<Plate, bool>> directionsExpression = null;

@@ -165,7 +165,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Plates
             return await _plateRepository.FindPlatesNotSyncAsync().ConfigureAwait( false ); ;
         }
 
-        public async Task<int> CountPlatesSinceByCameraAsync( DateTime lastReset, int cameraId, VehicleDirection[] vehicleDirection )
+        public async Task<int> CountPlatesSinceByCameraAsync( DateTime lastReset, int cameraId, params VehicleDirection[] vehicleDirection )
         {
             return await _plateRepository.CountPlatesSinceByCameraAsync( lastReset, cameraId, vehicleDirection ).ConfigureAwait( false );
         }

@@ -39,14 +39,8 @@ namespace Pelrarix.plugin.HelixServer.Services.Schedules
                 return false;
             }
 
-            var hour = date.Hour;
-            if (timeFrame.StartHour > hour || timeFrame.StopHour < hour)
-            {
-                return false;
-            }
-
-            var minute = date.Minute;
-            if (timeFrame.StartMinute > minute || timeFrame.StopMinute < minute)
+            var minute = date.Hour * 60 + date.Minute;
+            if (timeFrame.StartHour * 60 + timeFrame.StartMinute > minute || timeFrame.StopHour * 60 + timeFrame.StopMinute < minute)
             {
                 return false;
             }

@@ -39,7 +39,7 @@ namespace Pelrarix.plugin.HelixServer.Nancy.REST.Validation
             Camera ocrImageCamera = _cameraService.Get(imageResource.CameraId);
 
             //If camera is from ANPR and plate has imageOCR
-            if (ocrImageCamera.Type == CameraType.ANPR && plate.OcrImageId > 0)
+            if (ocrImageCamera.Type == CameraType.Reader && plate.OcrImageId > 0)
             {
                 return false;
             }

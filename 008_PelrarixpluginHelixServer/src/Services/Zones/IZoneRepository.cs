@@ -1,0 +1,8 @@
+using Pelrarix.Core.Datastore;
+
+namespace Pelrarix.plugin.HelixServer.Services.Zones
+{
+    public interface IZoneRepository : INoDeleteBasicRepository<Zone>, IBasicRepositoryAsync<Zone>
+    {
+    }
+}

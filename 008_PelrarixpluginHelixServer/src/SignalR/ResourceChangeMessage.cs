@@ -1,0 +1,17 @@
+using Pelrarix.Core.Datastore.Events;
+
+namespace Pelrarix.plugin.HelixServer.SignalR
+{
+    /// <summary>The body of a SignalR message telling that a resource changed.</summary>
+    public class ResourceChangeMessage<TResource>
+    {
+        public ResourceChangeMessage(TResource resource, ModelAction action)
+        {
+            Resource = resource;
+            Action = action;
+        }
+
+        public TResource Resource { get; private set; }
+        public ModelAction Action { get; private set; }
+    }
+}

@@ -35,6 +35,7 @@ namespace Pelrarix.Framework.Tests
         {
             var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
             new ConfigFileProvider(new AppFolderInfo(ctx)).SetValue("MainDBName", Database);
+            new ConfigFileProvider(new AppFolderInfo(ctx)).SetValue("PostgresDBName", Database + "_helix6");
             Assert.True(FreshDatabase.Value);
             IContainer container = null;
             Bootstrap.Start(ctx, null, c => container = c, null);
@@ -58,6 +59,7 @@ namespace Pelrarix.Framework.Tests
         {
             TestDb.Drop("pelrarix_fw_example");
             new ConfigFileProvider(new AppFolderInfo(new StartupContext("data=" + _data))).SetValue("MainDBName", "pelrarix_fw_example");
+            new ConfigFileProvider(new AppFolderInfo(new StartupContext("data=" + _data))).SetValue("PostgresDBName", "pelrarix_fw_example_helix6");
             var start = new ProcessStartInfo("mono", "PelrarixHost.exe data=" + _data + " dbhost=127.0.0.1")
             {
                 WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory,

@@ -23,6 +23,10 @@ Public Interface IZalvinorAlprApi
 	Sub AddLog(ByVal log_level As Integer, ByVal log_message As String)
 	Function GetNumZalvinorAlprProcesses() As Integer
 	Function GetZalvinorALPRProcessId(ByVal index_list As Integer) As Integer
+	''' <summary>
+	''' The runner's video status as 016 gives it: 0 both cameras connected, 1 only the ALPR camera,
+	''' 2 only the scene camera, 3 none; -1 for a runner that is unknown, has exited or does not answer.
+	''' </summary>
 	Function IsVideoRunning(ByVal vaxalpr_id As Integer) As Integer
 	Sub Shutdown()
 	Sub ResumeAlpr(ByVal vaxalpr_id As Integer)
@@ -49,4 +53,34 @@ End Enum
 Public Enum tSystemMsg
     MSG_WARNING = 1
     MSG_ERROR = 2
+End Enum
+
+''' <summary>
+''' Levels of IZalvinorAlprApi.AddLog, numbered as Logger.GetLogLevel reads them.
+''' </summary>
+Public Enum tLogLevel
+    LOG_VERBOSE = 1
+    LOG_BASIC = 2
+    LOG_EXCEPTION = 3
+    LOG_CRITICAL = 4
+End Enum
+
+''' <summary>
+''' error_code of StartZalvinorAlpr.
+''' </summary>
+Public Enum tStartError
+    ERROR_OK = 0
+    ERROR_INITARGUMENT_NOT_VALID = 1
+    ERROR_MAX_INSTANCES = 2
+    ERROR_CANNOT_OPEN_NETWORKPORT = 3
+    ERROR_CANNOT_FIND_VAXALPR_DLL = 4
+    ERROR_EXCEPTION = 5
+End Enum
+
+''' <summary>
+''' Result of StopZalvinorAlpr once the manager is initialized.
+''' </summary>
+Public Enum tStopError
+    ERROR_SHUTDOWN_OK = 0
+    ERROR_SHUTDOWN_FAIL = 1
 End Enum

@@ -813,7 +813,7 @@ Public Class AlprConfigDoc
         _differentPlatesDistance = ExtractInt(_params("DifferentPlatesDistance"), _differentPlatesDistance)
 
         _enableReadingPlateRegion = ExtractBool(_params("EnableReadingPlateRegion"), _enableReadingPlateRegion)
-        _enabledADR = ExtractBool(_params("EnabledADR"), _enabledADR)
+        _enabledADR = ExtractBool(_params("EnableADR"), _enabledADR)
         _enableGPU = ExtractBool(_params("EnableGPU"), _enableGPU)
         _ocrDebugMode = ExtractBool(_params("OcrDebugMode"), _ocrDebugMode)
 
@@ -1057,6 +1057,11 @@ Public Class AlprConfigDoc
             bUserTagParsing = bUserTagParsing Or wnewParam.ToLower().Equals(_userTag(0).ToLower())
 
             wnewParam = file.ReadLine()
+            If wnewParam Is Nothing AndAlso (bROIParsing Or bCountriesParsing Or bStatesUSAParsing Or bUserTagParsing) Then
+                file.Close()
+                _error_code = "Error in configuration file: section not closed"
+                Return False
+            End If
 
             ' The section is closed by looking at the next line before it is processed, so an end
             ' tag line is never treated as content either.

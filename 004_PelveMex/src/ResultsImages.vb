@@ -28,13 +28,13 @@ Friend Class ResultsImages
 
         'Save the available images
         If alpr_plate.ImageOcr IsNot Nothing Then
-            img_bytes = alpr_plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VXIMAGE_JPEG)
+            img_bytes = alpr_plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG)
             SaveImageToHistory(instance_id, path_result, alpr_plate, img_bytes, "ocr_img", alpr_plate.ImageOcr.Width, alpr_plate.ImageOcr.Height)
         End If
         ' Each image is saved only if it is present. A plate with neither image still gets the
         ' Images folder created.
         If alpr_plate.ImageEnvironment IsNot Nothing Then
-            img_bytes = alpr_plate.ImageEnvironment.GetImageBytesAs(VxImage.ImageType.VXIMAGE_JPEG)
+            img_bytes = alpr_plate.ImageEnvironment.GetImageBytesAs(VxImage.ImageType.VX_JPEG)
             SaveImageToHistory(instance_id, path_result, alpr_plate, img_bytes, "environment", alpr_plate.ImageEnvironment.Width, alpr_plate.ImageEnvironment.Height)
         End If
 
@@ -130,7 +130,7 @@ Friend Class ResultsImages
         Next
         pen_rect.Dispose()
         'Wrap back to VxImage
-        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VXIMAGE_JPEG, 0, Nothing)
+        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
         'Release contexts
         gpx.Dispose()
         ' The bitmap is disposed only after vxCreateFromBitmap has read it into vx_res.
@@ -176,7 +176,7 @@ Friend Class ResultsImages
         gpx.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
         gpx.DrawString(text_overlay, text_font, myBrush, pos)
         'Wrap back to VxImage
-        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VXIMAGE_JPEG, 0, Nothing)
+        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
         'Release contexts
         myBrush.Dispose()
         ' brush_back is created even when no background is drawn, so it is released on every path.

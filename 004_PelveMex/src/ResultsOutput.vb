@@ -31,7 +31,7 @@ Friend Class ResultsOutput
     Public Sub Initialize(obj_cfg As AlprConfigDoc)
         Dim objCfg As AlprConfigParser
         objCfg = New AlprConfigParser()
-        GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOGLEVEL_INFO, "Initializing output results manager...")
+        GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOG_INFO, "Initializing output results manager...")
         _objCfg = obj_cfg
         ' The remote publisher exists only when network publishing is enabled. Otherwise
         ' SendResults does nothing.
@@ -58,7 +58,7 @@ Friend Class ResultsOutput
             _rootDir = String.Empty
             Throw New Exception(ex_io.Message)
         End Try
-        GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOGLEVEL_INFO, "OK")
+        GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOG_INFO, "OK")
     End Sub
 
     ''' <summary>
@@ -77,7 +77,7 @@ Friend Class ResultsOutput
                 _resImages.SaveImageToHistory(_objCfg.InstanceId, GetResultsDirectory(alpr_plate), alpr_plate)
             End If
         Catch ex As Exception
-            GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOGLEVEL_ERROR, "Error saving results to file: " & ex.Message)
+            GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOG_ERROR, "Error saving results to file: " & ex.Message)
         End Try
     End Sub
 

@@ -58,7 +58,7 @@ Friend Class ResultsRemote
             ' the next plate.
             asyncComm.SendAsync(_ip, _port, MsgBase.Encode(msg))
         Catch ex As Exception
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "ResultsRemote().SendPlate() Error: " & ex.Message)
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "ResultsRemote().SendPlate() Error: " & ex.Message)
         End Try
     End Sub
 

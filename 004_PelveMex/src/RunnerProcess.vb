@@ -55,7 +55,7 @@ Friend Class RunnerProcess
             _videoRunning(0) = Not _videoRunning(1)
             Return True
         Catch ex As Exception
-            GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOGLEVEL_ERROR, "Error initializing results subsystem => Unexpected exception caught: " & ex.Message & " Stack-Trace: " & ex.StackTrace)
+            GlobalVars.AddLog(SyriRen.ZalvinorLogLevel.LOG_ERROR, "Error initializing results subsystem => Unexpected exception caught: " & ex.Message & " Stack-Trace: " & ex.StackTrace)
         End Try
         Return False
     End Function

@@ -42,7 +42,7 @@ Friend Class RunnersManager
 
 		'Check if this instance ID is in use by another runner (It must be unique)
 		If (GetRunner(engine_id) IsNot Nothing) Then
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "Cannot launch ZalvinorALPR engine. The ID is in use")
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "Cannot launch ZalvinorALPR engine. The ID is in use")
 			Return False
 		End If
 
@@ -50,7 +50,7 @@ Friend Class RunnersManager
 		SyncLock _mutex
             ' Every tracked runner must share one base port. An empty list always passes.
             If _procALPR.Any(Function(x) x.GetPortNumberAsynchroServer <> base_port_number) Then
-                GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "All ZalvinorALPR engines running asynchronously must share the same Base Port Number")
+                GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "All ZalvinorALPR engines running asynchronously must share the same Base Port Number")
                 Return False
             End If
         End SyncLock
@@ -68,7 +68,7 @@ Friend Class RunnersManager
                 bBusyPort = _procALPR.Any(Function(x) x.GetPortNumberCommandsConsole = idx_port)
             End SyncLock
             str_message = String.Format("Checking if port #{0} is busy....{1}", idx_port, bBusyPort)
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, str_message)
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, str_message)
             If (bBusyPort = False) Then
                 console_port_number = idx_port
                 Exit For
@@ -78,7 +78,7 @@ Friend Class RunnersManager
         If bBusyPort = True Then
             console_port_number = console_port_number + _procALPR.Count
             str_message = String.Format("Port #{0} assigned to this runner (commands)", console_port_number)
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, str_message)
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, str_message)
         End If
         Return True
 
@@ -123,7 +123,7 @@ Friend Class RunnersManager
         End If
         ' New runners are refused only once more than 64 are tracked.
         If (_procALPR.Count > 64) Then
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "Maximum number of Runner Instances reached, cannot add more")
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "Maximum number of Runner Instances reached, cannot add more")
             Return False
         End If
 
@@ -182,7 +182,7 @@ Friend Class RunnersManager
                 _procALPR.Remove(runner_aux)
             End SyncLock
         Else
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "Error stopping ZalvinorALPR runner #id : " & vaxalpr_id.ToString())
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "Error stopping ZalvinorALPR runner #id : " & vaxalpr_id.ToString())
         End If
         Return True
     End Function
@@ -192,12 +192,12 @@ Friend Class RunnersManager
     ''' </summary>
     ''' <remarks>This gracefully kills any remaining ALPR instance running in the system. this is called before stopping the Manager</remarks>
     Public Sub Shutdown()
-        GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "Shutting down runners...")
+        GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Shutting down runners...")
         ' Each pass stops the runner at index 0. Only successful terminations shrink the list.
         While _procALPR.Count > 0
             Me.StopProcess(_procALPR(0).ID)
         End While
-        GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "All runners off...")
+        GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "All runners off...")
     End Sub
 
 #End Region
@@ -240,18 +240,18 @@ Friend Class RunnersManager
 	Private Function kill_process(ByVal alpr_id As Integer, ByVal proc As Process) As Boolean
 		Try
             'Avoid zombie processes
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "Trying to terminate process...")
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Trying to terminate process...")
 			' The process gets 30 s to exit after Kill. A timeout is raised as an exception so the
 			' single catch logs it and returns False.
 			proc.Kill()
 			If proc.WaitForExit(30000) = True Then
-                GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "Process for ZalvinorALPR ID " & alpr_id & " terminated with 'kill' OK!")
+                GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Process for ZalvinorALPR ID " & alpr_id & " terminated with 'kill' OK!")
                 Return True
             Else
                 Throw New Exception("Could not terminate ZalvinorALPR ID " & alpr_id & ". Zombie process in the system!!")
             End If
         Catch ex_f As Exception
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_ERROR, "Error terminating process. Exception handled killing process: " & ex_f.Message)
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_ERROR, "Error terminating process. Exception handled killing process: " & ex_f.Message)
             Return False
         End Try
     End Function
@@ -266,12 +266,12 @@ Friend Class RunnersManager
         ' A runner that has already exited counts as terminated without contacting it.
         If (runner.Instance.HasExited = False) Then
             'Terminate the remote process
-            GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "Shutting down runner " & runner.ID.ToString())
+            GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Shutting down runner " & runner.ID.ToString())
             Dim client As New SynchroClient()
             ' AndAlso waits up to 30 s only when the stop request succeeded. Otherwise, or if the
             ' wait times out, the process is killed.
             If (client.StopRunner(runner) = True) AndAlso (runner.Instance.WaitForExit(30000) = True) Then
-                GlobalVars.AddLog(ZalvinorLogLevel.LOGLEVEL_INFO, "Process for ZalvinorALPR ID " & runner.ID & " terminated under control OK!")
+                GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Process for ZalvinorALPR ID " & runner.ID & " terminated under control OK!")
                 Return True
             Else
                 If (kill_process(runner.ID, runner.Instance) = False) Then

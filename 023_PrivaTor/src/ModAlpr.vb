@@ -109,11 +109,11 @@ Friend Module ModAlpr
     Public Function GetVideoAlprStatus(alpr_id As Integer) As InfoCameraAlpr.tCameraStatus
         Dim dCameraStatus As Integer = AppGlobals._alpr.IsVideoRunning(alpr_id)
 
-        ' -1 means off, and 1 or 3 mean running. Every other value, such as 0 or 2, is treated as
-        ' disconnected.
+        ' -1 means off; the runner's 0 (both cameras) or 1 (only the ALPR camera) mean running, 2 or 3
+        ' (ALPR camera not connected) disconnected.
         If dCameraStatus = -1 Then
             Return InfoCameraAlpr.tCameraStatus.CAMERA_OFF
-        ElseIf dCameraStatus = 1 Or dCameraStatus = 3 Then
+        ElseIf dCameraStatus = 0 Or dCameraStatus = 1 Then
             Return InfoCameraAlpr.tCameraStatus.CAMERA_ON
         Else
             Return InfoCameraAlpr.tCameraStatus.CAMERA_DISCONNECTED

@@ -125,7 +125,7 @@ Friend Class AlprSystem
 
         If _bInited Then
 
-            Return _alprEngine.Plates()
+            Return _alprEngine.get_plates()
 
         End If
 

@@ -205,6 +205,7 @@ Friend Module MainRunner
             ' Waits with no timeout. Nothing in this file sets _runNotify, so only the command
             ' server ends this wait.
             _runNotify.WaitOne(-1, False)
+            _runner.Shutdown()
             RunnerGlobals.AddLog(VaxLogLevel.LOG_INFO, ">> VaxALPR Runner signaled by commands server, time to quit")
 
         Catch vax_ex As VaxAlprException

@@ -64,7 +64,7 @@ Module RunnerGlobals
 
     ''' <summary>
     ''' If a log manager is initialized, adds the specified message to the log manager.
-    ''' Otherwise displays the message in the topmost window.
+    ''' Otherwise writes the message to the console.
     ''' </summary>
     ''' <param name="log_level"></param>
     ''' <param name="msg_log"></param>
@@ -74,8 +74,8 @@ Module RunnerGlobals
         If _logMng IsNot Nothing Then
             _logMng.Add(_appName, log_level, msg_log)
         Else
-            'Log manager engine is disabled. Display alert message instead on the topmost level
-            MsgBox(msg_log, MsgBoxStyle.Exclamation)
+            'Log manager engine is disabled. Display the message on the console instead
+            Console.WriteLine(msg_log)
         End If
     End Sub
 

@@ -117,20 +117,20 @@ Friend Class RunnerSystem
     End Property
 
     Private Shared Function InitVideoSystem(index_runner As Integer, video_data As VideoSourceData, video_reconnect As Boolean) As Boolean
-        AddLog(VaxLogLevel.TraceLevel_max, "Initializing Video Subsystem Thread...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Initializing Video Subsystem Thread...")
         _video_manager(index_runner) = Nothing
         _video_manager(index_runner) = New VideoManager()
         Select Case _video_manager(index_runner).InitializeVideoSubSystem(video_data, video_reconnect)
-            Case VideoManager.tVideoStatus.VID_NOT_INITIALIZED
-                AddLog(VaxLogLevel.TraceLevel_error, "Video initialization failed: Cannot create the video source")
+            Case VideoManager.tVideoStatus.VIDEO_OFF
+                AddLog(VaxLogLevel.LOG_ERROR, "Video initialization failed: Cannot create the video source")
                 Return False
             ' This is still treated as success: the thread starts, and GetFrame yields nothing
             ' until the connection is made.
-            Case VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_NOT_CONNECTED
-                AddLog(VaxLogLevel.TraceLevel_info, "Video initialization ok but the video connection could not be stablished ")
+            Case VideoManager.tVideoStatus.VIDEO_DISCONNECTED
+                AddLog(VaxLogLevel.LOG_INFO, "Video initialization ok but the video connection could not be stablished ")
                 '' Do not exit, try later in the loop
-            Case VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED
-                AddLog(VaxLogLevel.TraceLevel_max, "Video Initialized OK!")
+            Case VideoManager.tVideoStatus.VIDEO_ON
+                AddLog(VaxLogLevel.LOG_DEBUG, "Video Initialized OK!")
         End Select
         Return True
     End Function
@@ -142,10 +142,10 @@ Friend Class RunnerSystem
         ' fires.
         _b_ocr_thread_start = False
 
-        AddLog(VaxLogLevel.TraceLevel_max, "Initializing VaxALPR Subsystem Thread...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Initializing VaxALPR Subsystem Thread...")
         _alpr = New AlprSystem()
         If (_alpr.InitializeALPRSubSystem(_runner_id, _central_port) > 0) Then
-            AddLog(VaxLogLevel.TraceLevel_error, "Error Initializing OCR thread subsystem")
+            AddLog(VaxLogLevel.LOG_ERROR, "Error Initializing OCR thread subsystem")
             _alpr = Nothing
             _eventCheckOcrStatus.Set()
             Return
@@ -154,7 +154,7 @@ Friend Class RunnerSystem
         _b_ocr_thread_start = True
         _eventCheckOcrStatus.Set()
 
-        AddLog(VaxLogLevel.TraceLevel_max, "VaxALPR OCR Thread  running...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "VaxALPR OCR Thread  running...")
         While True
             Try
                 vximg = VideoFrameOCR
@@ -170,7 +170,7 @@ Friend Class RunnerSystem
         End While
 
         If _alpr IsNot Nothing Then
-            AddLog(VaxLogLevel.TraceLevel_max, "Shutting down OCR engine")
+            AddLog(VaxLogLevel.LOG_DEBUG, "Shutting down OCR engine")
             _alpr.ShutdownALPRSubSystem()
         End If
     End Sub
@@ -193,19 +193,19 @@ Friend Class RunnerSystem
         _b_runner_thread_start(current_runner_video_ix) = False
         _b_runner_thread_start(current_runner_video_ix) = InitVideoSystem(current_runner_video_ix, vdata, video_reconnect_in)
         If _b_runner_thread_start(current_runner_video_ix) = False Then
-            AddLog(VaxLogLevel.TraceLevel_error, "Error Initializing Video Subsystem")
+            AddLog(VaxLogLevel.LOG_ERROR, "Error Initializing Video Subsystem")
             _eventCheckVideoStatus(current_runner_video_ix).Set()
             Return
         End If
         If vdata.IsAlpr Then
             q_id = 1
         End If
-        AddLog(VaxLogLevel.TraceLevel_max, "Initializing VaxALPR Queues Images Modules...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Initializing VaxALPR Queues Images Modules...")
         Call vtInitQueue(MAX_QUEUE_IMAGES, q_id)
 
         '' Everything went right. start polling images...
         _eventCheckVideoStatus(current_runner_video_ix).Set()
-        AddLog(VaxLogLevel.TraceLevel_max, "VaxALPR Video Threading running...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "VaxALPR Video Threading running...")
         While True
             Try
                 vximg = Nothing
@@ -221,9 +221,9 @@ Friend Class RunnerSystem
                     copy_img = vximg
                     ' JPEG at quality 90 shrinks each queued RGB frame. Frames of other types are
                     ' queued unchanged.
-                    If vximg.GetImageType() = VxImage.ImageType.TYPE_RGB Then
+                    If vximg.GetImageType() = VxImage.ImageType.VX_RGB Then
                         '' Reduce the image quality
-                        copy_img = vximg.ConvertTo(VxImage.ImageType.TYPE_JPG, 90)
+                        copy_img = vximg.ConvertTo(VxImage.ImageType.VX_JPEG, 90)
                     End If
                     ' Each queue keeps MAX_QUEUE_IMAGES frames and is initialised once per thread
                     ' before the loop.
@@ -237,12 +237,12 @@ Friend Class RunnerSystem
             End Try
         End While
 
-        AddLog(VaxLogLevel.TraceLevel_max, "Terminating video thread...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Terminating video thread...")
         Try
             _video_manager(current_runner_video_ix).ShutdownVideoSubSystem()
             _video_manager(current_runner_video_ix) = Nothing
         Catch ex As Exception
-            AddLog(VaxLogLevel.TraceLevel_error, "Error shutting down video stream: " + ex.Message)
+            AddLog(VaxLogLevel.LOG_ERROR, "Error shutting down video stream: " + ex.Message)
         End Try
     End Sub
 
@@ -261,15 +261,15 @@ Friend Class RunnerSystem
         _b_runner_thread_start(current_runner_video_ix) = False
         _b_runner_thread_start(current_runner_video_ix) = InitVideoSystem(current_runner_video_ix, vdata, video_reconnect_in)
         If _b_runner_thread_start(current_runner_video_ix) = False Then
-            AddLog(VaxLogLevel.TraceLevel_error, "Error Initializing Video Subsystem")
+            AddLog(VaxLogLevel.LOG_ERROR, "Error Initializing Video Subsystem")
             _eventCheckVideoStatus(current_runner_video_ix).Set()
             Return
         End If
         If is_alpr Then
             _alpr = New AlprSystem()
-            AddLog(VaxLogLevel.TraceLevel_max, "Initializing VaxALPR Subsystem Thread...")
+            AddLog(VaxLogLevel.LOG_DEBUG, "Initializing VaxALPR Subsystem Thread...")
             If (_alpr.InitializeALPRSubSystem(_runner_id, _central_port) > 0) Then
-                AddLog(VaxLogLevel.TraceLevel_error, "Error Initializing VaxALPR Subsystem")
+                AddLog(VaxLogLevel.LOG_ERROR, "Error Initializing VaxALPR Subsystem")
                 ' The video subsystem is released before the event is signalled, because this
                 ' thread ends here.
                 _video_manager(current_runner_video_ix).ShutdownVideoSubSystem()
@@ -280,14 +280,14 @@ Friend Class RunnerSystem
             End If
             q_id = 1
         End If
-        AddLog(VaxLogLevel.TraceLevel_max, "Initializing VaxALPR Queues Images Modules...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Initializing VaxALPR Queues Images Modules...")
         Call vtInitQueue(MAX_QUEUE_IMAGES, q_id)
 
         '' Everything went right. start polling images...
         _eventCheckVideoStatus(current_runner_video_ix).Set()
         GetTime()
         '' Looks Everything went right. Start Processing...
-        AddLog(VaxLogLevel.TraceLevel_max, "VaxALPR Runner Thread is running...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "VaxALPR Runner Thread is running...")
         While True
             Try
                 vximg = Nothing
@@ -295,8 +295,8 @@ Friend Class RunnerSystem
                 If vximg IsNot Nothing Then
                     '' Reduce Delta: Convert from RGB to JPEG
                     copy_img = vximg
-                    If vximg.GetImageType() = VxImage.ImageType.TYPE_RGB Then
-                        copy_img = vximg.ConvertTo(VxImage.ImageType.TYPE_JPG, 75)
+                    If vximg.GetImageType() = VxImage.ImageType.VX_RGB Then
+                        copy_img = vximg.ConvertTo(VxImage.ImageType.VX_JPEG, 75)
                     End If
                     real_buff_len = copy_img.GetImageLength
                     vtEnqueue(copy_img.GetTimeStamp, copy_img.Width, copy_img.Height, real_buff_len, copy_img.GetImageType, copy_img.GetImageBytes, q_id)
@@ -319,17 +319,17 @@ Friend Class RunnerSystem
         End While
 
         If _alpr IsNot Nothing And is_alpr Then
-            AddLog(VaxLogLevel.TraceLevel_max, "Shutting down OCR engine")
+            AddLog(VaxLogLevel.LOG_DEBUG, "Shutting down OCR engine")
             _alpr.ShutdownALPRSubSystem()
         End If
 
 
-        AddLog(VaxLogLevel.TraceLevel_max, "Terminating video thread...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Terminating video thread...")
         Try
             _video_manager(current_runner_video_ix).ShutdownVideoSubSystem()
             _video_manager(current_runner_video_ix) = Nothing
         Catch ex As Exception
-            AddLog(VaxLogLevel.TraceLevel_error, "Error shutting down video stream: " + ex.Message)
+            AddLog(VaxLogLevel.LOG_ERROR, "Error shutting down video stream: " + ex.Message)
         End Try
     End Sub
 
@@ -344,11 +344,11 @@ Friend Class RunnerSystem
         Array.Copy(data_buffer, img_data, img_len)
         Dim vximg As VxImage = Nothing
         Select Case img_type
-            Case VxImage.ImageType.TYPE_JPG
+            Case VxImage.ImageType.VX_JPEG
                 vximg = VxImage.vxCreateFromJPEG(img_data, width, height, time_stamp)
-            Case VxImage.ImageType.TYPE_RGB
+            Case VxImage.ImageType.VX_RGB
                 vximg = VxImage.vxCreateFromRGB(img_data, width, height, time_stamp, False, quality)
-            Case VxImage.ImageType.TYPE_GRAY
+            Case VxImage.ImageType.VX_GRAY8
                 vximg = VxImage.vxCreateFromGray8(img_data, width, height, time_stamp, False, quality)
         End Select
         If img_rotation <> 0 Then
@@ -393,8 +393,8 @@ Friend Class RunnerSystem
                 Next
             End If
         Catch ex As Exception
-            AddLog(VaxLogLevel.TraceLevel_error, "SendPlateResultsToManager() Error: " + ex.Message)
-            AddLog(VaxLogLevel.TraceLevel_error, "SendPlateResultsToManager() StackTrace: " + ex.StackTrace)
+            AddLog(VaxLogLevel.LOG_ERROR, "SendPlateResultsToManager() Error: " + ex.Message)
+            AddLog(VaxLogLevel.LOG_ERROR, "SendPlateResultsToManager() StackTrace: " + ex.StackTrace)
         End Try
     End Sub
 
@@ -407,7 +407,7 @@ Friend Class RunnerSystem
 
         '' VALIDATE the configuration file
         If tVideoData Is Nothing Then
-            AddLog(VaxLogLevel.TraceLevel_error, "Cannot create video source object: " + host)
+            AddLog(VaxLogLevel.LOG_ERROR, "Cannot create video source object: " + host)
             Return False
         End If
         ' A single source, or more than MAX_VIDEO_SOURCES, uses only the first entry, which must
@@ -415,7 +415,7 @@ Friend Class RunnerSystem
         If tVideoData.Length = 1 Or tVideoData.Length > MAX_VIDEO_SOURCES Then
             '' This is an error: Maybe only one video source but it is not ALPR
             If tVideoData(0).IsAlpr = False Then
-                AddLog(VaxLogLevel.TraceLevel_error, "The camera must be ALPR video")
+                AddLog(VaxLogLevel.LOG_ERROR, "The camera must be ALPR video")
                 Return False
             End If
             vdata_dir(0) = tVideoData(0)
@@ -423,11 +423,11 @@ Friend Class RunnerSystem
         End If
         If tVideoData.Length = MAX_VIDEO_SOURCES Then
             If tVideoData(0).IsAlpr = False And tVideoData(1).IsAlpr = False Then
-                AddLog(VaxLogLevel.TraceLevel_error, "At least one camera must be ALPR video")
+                AddLog(VaxLogLevel.LOG_ERROR, "At least one camera must be ALPR video")
                 Return False
             End If
             If tVideoData(0).IsAlpr = True And tVideoData(1).IsAlpr = True Then
-                AddLog(VaxLogLevel.TraceLevel_error, "At least one camera must be ENVIRONMENT video")
+                AddLog(VaxLogLevel.LOG_ERROR, "At least one camera must be ENVIRONMENT video")
                 Return False
             End If
             ' The ALPR camera always goes to index 0, whatever order the configuration lists the
@@ -448,7 +448,7 @@ Friend Class RunnerSystem
         _numVideoSources = 0
         Try
             For runner_ix As Integer = 0 To num_sources - 1
-                AddLog(VaxLogLevel.TraceLevel_max, String.Format("Initializing runner thread index {0}/{1}...", runner_ix, num_sources))
+                AddLog(VaxLogLevel.LOG_DEBUG, String.Format("Initializing runner thread index {0}/{1}...", runner_ix, num_sources))
                 '' Call InitializeVideoSystem in separate thread    
                 If _video_ocr_parallel Then
                     _video_thread(runner_ix) = New Thread(AddressOf VideoRunner)
@@ -466,11 +466,11 @@ Friend Class RunnerSystem
                     Throw New ZalvinorVideoException("Runner FAILED initializing video thread")
                 End If
                 _numVideoSources += 1
-                AddLog(VaxLogLevel.TraceLevel_max, "Video Runner thread initialized OK ")
+                AddLog(VaxLogLevel.LOG_DEBUG, "Video Runner thread initialized OK ")
             Next
         Catch ex As ZalvinorVideoException
-            AddLog(VaxLogLevel.TraceLevel_error, "Runner thread initialization failed: " + ex.Message)
-            AddLog(VaxLogLevel.TraceLevel_error, "STACK TRACE: " + ex.StackTrace)
+            AddLog(VaxLogLevel.LOG_ERROR, "Runner thread initialization failed: " + ex.Message)
+            AddLog(VaxLogLevel.LOG_ERROR, "STACK TRACE: " + ex.StackTrace)
             Return False
         End Try
 
@@ -483,30 +483,32 @@ Friend Class RunnerSystem
                 If _b_ocr_thread_start = False Then
                     Throw New ZalvinorVideoException("Runner FAILED initializing OCR thread")
                 End If
-                AddLog(VaxLogLevel.TraceLevel_max, "OCR Runner thread initialized OK ")
+                AddLog(VaxLogLevel.LOG_DEBUG, "OCR Runner thread initialized OK ")
             Catch ex As Exception
                 ' If OCR fails, the video threads already running are stopped before returning
                 ' False.
                 Call ShutdownVideoThread()
-                AddLog(VaxLogLevel.TraceLevel_error, "Runner thread initialization failed: " + ex.Message)
-                AddLog(VaxLogLevel.TraceLevel_error, "STACK TRACE: " + ex.StackTrace)
+                AddLog(VaxLogLevel.LOG_ERROR, "Runner thread initialization failed: " + ex.Message)
+                AddLog(VaxLogLevel.LOG_ERROR, "STACK TRACE: " + ex.StackTrace)
                 Return False
             End Try
         End If
-        AddLog(VaxLogLevel.TraceLevel_max, "Playing all video sources and processing VaxALPR OK...")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Playing all video sources and processing VaxALPR OK...")
         Return True
     End Function
 
     Private Sub ShutdownVideoThread()
         For current_runner_video_ix As Integer = 0 To MAX_VIDEO_SOURCES - 1
             If _video_thread(current_runner_video_ix) IsNot Nothing Then
-                AddLog(VaxLogLevel.TraceLevel_max, String.Format("Shutting down video thread index {0}...", current_runner_video_ix))
+                AddLog(VaxLogLevel.LOG_DEBUG, String.Format("Shutting down video thread index {0}...", current_runner_video_ix))
                 ' Interrupt lets the runner leave its loop and shut down its video manager. Abort
-                ' is the fallback after 3 seconds.
+                ' is the fallback after 3 seconds; an aborted runner skips that shutdown, so it is
+                ' done here (an open stream keeps the process from ending under Mono).
                 _video_thread(current_runner_video_ix).Interrupt()
                 If _video_thread(current_runner_video_ix).Join(3000) = False Then
-                    AddLog(VaxLogLevel.TraceLevel_warning, "Video Thread did not terminate normally, aborting")
+                    AddLog(VaxLogLevel.LOG_WARNING, "Video Thread did not terminate normally, aborting")
                     _video_thread(current_runner_video_ix).Abort()
+                    _video_manager(current_runner_video_ix)?.ShutdownVideoSubSystem()
                 End If
                 _video_thread(current_runner_video_ix) = Nothing
             End If
@@ -515,16 +517,16 @@ Friend Class RunnerSystem
 
     Private Sub ShutdownOcrThread()
         If _ocr_thread IsNot Nothing Then
-            AddLog(VaxLogLevel.TraceLevel_max, String.Format("Shutting down OCR thread"))
+            AddLog(VaxLogLevel.LOG_DEBUG, String.Format("Shutting down OCR thread"))
             _ocr_thread.Interrupt()
             ' The OCR thread gets 300 ms to stop before it is aborted.
             If _ocr_thread.Join(300) = False Then
-                AddLog(VaxLogLevel.TraceLevel_warning, "OCR Thread did not terminate normally, aborting")
+                AddLog(VaxLogLevel.LOG_WARNING, "OCR Thread did not terminate normally, aborting")
                 _ocr_thread.Abort()
             End If
             _ocr_thread = Nothing
         End If
-        AddLog(VaxLogLevel.TraceLevel_max, "Runner OCR thread is OFF")
+        AddLog(VaxLogLevel.LOG_DEBUG, "Runner OCR thread is OFF")
     End Sub
 
     Public Sub Shutdown()
@@ -561,20 +563,20 @@ Friend Class RunnerSystem
     Public Function VerifyVideoStatus() As String
         Dim t1 As Integer? = _video_manager(0)?.GetStatus
         If t1 Is Nothing Then
-            t1 = VideoManager.tVideoStatus.VID_NOT_INITIALIZED
+            t1 = VideoManager.tVideoStatus.VIDEO_OFF
         End If
         Dim t2 As Integer? = _video_manager(1)?.GetStatus
         If t2 Is Nothing Then
-            t2 = VideoManager.tVideoStatus.VID_NOT_INITIALIZED
+            t2 = VideoManager.tVideoStatus.VIDEO_OFF
         End If
 
-        If t1 = VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED And t2 = VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED Then
+        If t1 = VideoManager.tVideoStatus.VIDEO_ON And t2 = VideoManager.tVideoStatus.VIDEO_ON Then
             Return "0"
         End If
-        If t1 = VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED And t2 <> VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED Then
+        If t1 = VideoManager.tVideoStatus.VIDEO_ON And t2 <> VideoManager.tVideoStatus.VIDEO_ON Then
             Return "1"
         End If
-        If t1 <> VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED And t2 = VideoManager.tVideoStatus.VIDEO_SOURCE_AVAILABLE_AND_CONNECTED Then
+        If t1 <> VideoManager.tVideoStatus.VIDEO_ON And t2 = VideoManager.tVideoStatus.VIDEO_ON Then
             Return "2"
         End If
         Return "3"

@@ -72,7 +72,7 @@ Class SynchroServer
         Dim SEND_TIMEOUT_MILLIS As Integer = 10000
         Dim RECEIVE_TIMEOUT_MILLIS As Integer = 10000
 
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, "Creating synchro server in runner at port: " & tInfo.GetCommandsPortNumber())
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, "Creating synchro server in runner at port: " & tInfo.GetCommandsPortNumber())
         _listener = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
         Try
@@ -82,10 +82,10 @@ Class SynchroServer
             _listener.Bind(New IPEndPoint(IPAddress.Any, tInfo.GetCommandsPortNumber()))
             _listener.Listen(10)
         Catch ex As SocketException
-            RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, "Cannot create SYNCHRO listener: " & ex.Message)
+            RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, "Cannot create SYNCHRO listener: " & ex.Message)
             Return False
         Catch ex As Exception
-            RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_CRITICAL, "Unhandled exception caught creating SYNCHRO listener: " & ex.Message)
+            RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_FATAL, "Unhandled exception caught creating SYNCHRO listener: " & ex.Message)
             Return False
         End Try
         Return True
@@ -99,7 +99,7 @@ Class SynchroServer
         Do
             num_byte = handler.Receive(buffer_read)
             If read_bytes + num_byte > MAX_INCOMING_BUFFER Then
-                RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, String.Format("Synchro-Server. Data buffer overflow: {0:#,###} bytes", read_bytes + num_byte))
+                RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, String.Format("Synchro-Server. Data buffer overflow: {0:#,###} bytes", read_bytes + num_byte))
                 Return 0
             End If
             Array.Copy(buffer_read, 0, bytes, read_bytes, num_byte)
@@ -111,7 +111,7 @@ Class SynchroServer
             End If
         Loop While num_byte <> 0
 
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, String.Format("Synchro-Server. 0 bytes recieved before reaching TAIL condition"))
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, String.Format("Synchro-Server. 0 bytes recieved before reaching TAIL condition"))
         Return 0
     End Function
 
@@ -124,13 +124,13 @@ Class SynchroServer
         Dim handle_onnected As Boolean = False
         Dim serr As String = ""
 
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, "Enter Run() Synchro Server or Commands Console Server")
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, "Enter Run() Synchro Server or Commands Console Server")
         'Get Synchro Server information
         Dim sync_inf As ServerSynchroInfo = CType(tData, ServerSynchroInfo)
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, String.Format(">> Console port number: {0}", sync_inf.GetCommandsPortNumber()))
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, String.Format(">> Console port number: {0}", sync_inf.GetCommandsPortNumber()))
         'Validate commands console port is provided
         If sync_inf.GetCommandsPortNumber = -1 Then
-            RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, "Cannot start Synchro-Server. Port number not provided")
+            RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, "Cannot start Synchro-Server. Port number not provided")
             Return
         End If
         'Create the listener
@@ -140,24 +140,24 @@ Class SynchroServer
                 ' Program is suspended while waiting for an incoming connection.
                 Try
                     handle_onnected = False
-                    RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_INFO, "Waiting for connection...")
+                    RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_INFO, "Waiting for connection...")
                     handler = _listener.Accept()
-                    RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_INFO, "Connection accepted. Processig message from client...")
+                    RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_INFO, "Connection accepted. Processig message from client...")
                     Dim num_bytes As Integer = ExtractClientMessage(handler, data)
 
                     If num_bytes > 0 Then
                         message_to_send = Process(sync_inf, data, num_bytes)
                         If message_to_send IsNot Nothing Then
-                            _bExit = message_to_send.GetMessageType = TypeNetMessage.MSG_CLOSING
+                            _bExit = message_to_send.GetMessageType = TypeNetMessage.MSGOUT_EXITING_ENGINE
                         End If
                     Else
                         serr = "No data received from client application by runner synchro server"
-                        message_to_send = New MsgString(TypeNetMessage.MSG_ERROR, serr)
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, serr)
+                        message_to_send = New MsgString(TypeNetMessage.MSGOUT_ERROR, serr)
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, serr)
                     End If
 
                     If message_to_send IsNot Nothing Then
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_INFO, "Message processed. Returning response to client application")
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_INFO, "Message processed. Returning response to client application")
                         handler.Send(MsgBase.Encode(message_to_send))
                     End If
                     handle_onnected = True
@@ -167,33 +167,33 @@ Class SynchroServer
                     End If
                 Catch se As SocketException
                     If Not handle_onnected Then
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, "Server synchro connection is off..." & se.Message)
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, "Server synchro connection is off..." & se.Message)
                     Else
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, "Error closing socket handler: " & se.Message)
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, "Error closing socket handler: " & se.Message)
                     End If
                 Catch e As Exception
                     If Not handle_onnected Then
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_CRITICAL, "Unhandled exception caught at synchro server: " & e.Message & " StackTrace: " & e.StackTrace)
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_FATAL, "Unhandled exception caught at synchro server: " & e.Message & " StackTrace: " & e.StackTrace)
                     Else
-                        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, "Closing Sockets after crash detected...")
+                        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, "Closing Sockets after crash detected...")
                     End If
 
                 End Try
             End While
             'This server is about to shut down
-            RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, ">> Shutting down ZalvinorALPR Runner Synchronous Server...")
+            RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, ">> Shutting down ZalvinorALPR Runner Synchronous Server...")
 
             Try
                 If (_listener IsNot Nothing) Then
                     _listener.Close()
                 End If
             Catch se As SocketException
-                RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, "Socket execption caught closing listener by synchro server: " & se.Message)
+                RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, "Socket execption caught closing listener by synchro server: " & se.Message)
             Catch e As Exception
-                RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_CRITICAL, "Unhandled exception caught closing listener by synchro server: " & e.Message)
+                RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_FATAL, "Unhandled exception caught closing listener by synchro server: " & e.Message)
             End Try
             'Notify default thread (AutoResetEvent) that TeltaTia Synchro server message is done
-            RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_DEBUG, ">> Exiting ZalvinorALPR Runner Synchronous server, signaling main thread")
+            RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_DEBUG, ">> Exiting ZalvinorALPR Runner Synchronous server, signaling main thread")
             sync_inf.GetSynchronizationObject.Set()
         End If
     End Sub
@@ -208,38 +208,38 @@ Class SynchroServer
         Dim message_to_client As MsgBase = Nothing
         Dim this_alpr As AlprSystem = RunnerSystem.GetAlpr()
         Dim stmp As String = String.Format("Message received by Synchro-Server: {0} bytes", num_bytes)
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_INFO, stmp)
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_INFO, stmp)
 
         Dim msg_received As MsgBase = MsgBase.Decode(data, num_bytes)
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_INFO, "Decoding message..." + msg_received.GetMessageType.ToString())
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_INFO, "Decoding message..." + msg_received.GetMessageType.ToString())
         Select Case msg_received.GetMessageType
-            Case TypeNetMessage.MSG_VAXALPR_OFF
+            Case TypeNetMessage.MSGIN_PAUSE_ENGINE
                 '***********************************************************************************************
                 ' Request soft OFF of the system. Could be restarted by ZalvinorTrafficServer
                 '***********************************************************************************************
                 RunnerSystem.EngineStatus = RunnerSystem.EnumEngineStatus.VAXALPR_OFF
-                message_to_client = New MsgCode(TypeNetMessage.MSG_OK)
-            Case TypeNetMessage.MSG_VAXALPR_ON
+                message_to_client = New MsgCode(TypeNetMessage.MSG_GENERIC)
+            Case TypeNetMessage.MSGIN_RESUME_ENGINE
                 ''' <summary>
                 ''' This code is for safety. ZalvinorTrafficServer wakes up the system, if it was previously idle
                 ''' </summary>
                 ''' <remarks></remarks>
                 RunnerSystem.EngineStatus = RunnerSystem.EnumEngineStatus.VAXALPR_ON
-                message_to_client = New MsgCode(TypeNetMessage.MSG_OK)
-            Case TypeNetMessage.MSG_WAKE_UP_AND_ROLL
+                message_to_client = New MsgCode(TypeNetMessage.MSG_GENERIC)
+            Case TypeNetMessage.MSGIN_SIGNAL
                 ''' <summary>
                 ''' Force the waking-up of alpr system
                 ''' </summary>
                 ''' <remarks></remarks>
                 this_alpr.SignalAlpr()
-                message_to_client = New MsgCode(TypeNetMessage.MSG_OK)
-            Case TypeNetMessage.MSG_VAXALPR_CLOSE
+                message_to_client = New MsgCode(TypeNetMessage.MSG_GENERIC)
+            Case TypeNetMessage.MSGIN_STOP_ENGINE
                 '***********************************************************************************************
                 '   Closing runner system
                 '***********************************************************************************************
                 RunnerSystem.EngineStatus = RunnerSystem.EnumEngineStatus.VAXALPR_OFF
-                message_to_client = New MsgCode(TypeNetMessage.MSG_CLOSING)
-            Case TypeNetMessage.MSG_GET_VIDEO_FRAME_AT_TIMESTAMP
+                message_to_client = New MsgCode(TypeNetMessage.MSGOUT_EXITING_ENGINE)
+            Case TypeNetMessage.MSGIN_REQ_FRAME
                 '***********************************************************************************************
                 '   Searching for specific frame
                 '***********************************************************************************************
@@ -247,23 +247,23 @@ Class SynchroServer
                     Dim get_frame_msg As MsgGetFrame = DirectCast(msg_received, MsgGetFrame)
                     Dim frame = MainRunner._runner.SearchFrame(get_frame_msg.GetTimeStamp, get_frame_msg.IsAlprCamera)
                     If frame IsNot Nothing Then
-                        message_to_client = New MsgFrame(TypeNetMessage.MSG_FRAME, frame)
+                        message_to_client = New MsgFrame(TypeNetMessage.MSGOUT_REQ_FRAME, frame)
                     End If
                 End If
-            Case TypeNetMessage.MSG_VALIDATE_VIDEO_STATUS
+            Case TypeNetMessage.MSGIN_RUNNER_STATUS
                 ''' <summary>
                 ''' Validating video status
                 ''' </summary>
                 ''' <remarks></remarks>
-                message_to_client = New MsgString(TypeNetMessage.MSG_STRING, MainRunner._runner.VerifyVideoStatus)
-            Case TypeNetMessage.MSG_LAST_CONFIG_DOC_NEW_PLATE_A
+                message_to_client = New MsgString(TypeNetMessage.MSGOUT_MESSAGE, MainRunner._runner.VerifyVideoStatus)
+            Case TypeNetMessage.MSGIN_GET_VIDEO_ALPR_FPS
                 ''' <summary>
                 ''' Get last xml document sent to central services
                 ''' </summary>
                 ''' <remarks></remarks>
-                message_to_client = New MsgString(TypeNetMessage.MSG_LAST_CONFIG_DOC_NEW_PLATE_A, String.Format("{0}", MainRunner._runner(0)))
-            Case TypeNetMessage.MSG_LAST_CONFIG_DOC_NEW_PLATE_B
-                message_to_client = New MsgString(TypeNetMessage.MSG_LAST_CONFIG_DOC_NEW_PLATE_B, String.Format("{0}", MainRunner._runner(1)))
+                message_to_client = New MsgString(TypeNetMessage.MSGIN_GET_VIDEO_ALPR_FPS, String.Format("{0}", MainRunner._runner(0)))
+            Case TypeNetMessage.MSGIN_GET_VIDEO_ENV_FPS
+                message_to_client = New MsgString(TypeNetMessage.MSGIN_GET_VIDEO_ENV_FPS, String.Format("{0}", MainRunner._runner(1)))
             Case Else
                 message_to_client = ErrorLogAndMsg("Incomming message from client application not supported")
         End Select
@@ -272,8 +272,8 @@ Class SynchroServer
     End Function
 
     Private Shared Function ErrorLogAndMsg(ByVal msg As String) As MsgString
-        RunnerGlobals.AddLog(ZalvinorLogLevel.ZALVINOR_LOG_LEVEL_WARNING, "ProcessClientMessage(): " & msg)
-        Return New MsgString(TypeNetMessage.MSG_ERROR, msg)
+        RunnerGlobals.AddLog(ZalvinorLogLevel.LOG_WARNING, "ProcessClientMessage(): " & msg)
+        Return New MsgString(TypeNetMessage.MSGOUT_ERROR, msg)
     End Function
 
 End Class

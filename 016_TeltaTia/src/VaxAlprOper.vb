@@ -137,13 +137,13 @@ Friend Class VaxAlprOper
         Dim num_plates_found As Integer
 
         Select Case vx_image.GetImageType
-            Case VxImage.ImageType.IMAGE_GRAY8
+            Case VxImage.ImageType.VX_GRAY8
                 num_plates_found = Me._engine.read_plate_gray8(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
 
-            Case VxImage.ImageType.IMAGE_RGB
+            Case VxImage.ImageType.VX_RGB
                 num_plates_found = Me._engine.read_plate_rgb(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
 
-            Case VxImage.ImageType.IMAGE_JPG
+            Case VxImage.ImageType.VX_JPEG
                 num_plates_found = Me._engine.read_plate_jpeg(id_ocr, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
 
             Case Else

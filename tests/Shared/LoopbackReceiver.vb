@@ -4,12 +4,14 @@ Imports System.Net.Sockets
 Imports Xunit
 
 ''' <summary>
-''' Test helper: a loopback listener on a free port that takes one connection and reads it to its end.
+''' Test helper: a loopback listener on a free port that takes connections one at a time and
+''' reads each to its end.
 ''' </summary>
 Friend Class LoopbackReceiver
     Implements IDisposable
 
     Private ReadOnly _listener As New TcpListener(IPAddress.Loopback, 0)
+    Private _accept As Task(Of TcpClient)
 
     Public Sub New()
         _listener.Start()
@@ -21,9 +23,18 @@ Friend Class LoopbackReceiver
         End Get
     End Property
 
-    Public Function Receive() As Byte()
-        Dim accept = _listener.AcceptTcpClientAsync()
-        Assert.True(accept.Wait(10000), "no connection")
+    ''' <summary>
+    ''' True when a connection comes within timeout ms; Receive then reads that one.
+    ''' </summary>
+    Public Function Connects(timeout As Integer) As Boolean
+        If _accept Is Nothing Then _accept = _listener.AcceptTcpClientAsync()
+        Return _accept.Wait(timeout)
+    End Function
+
+    Public Function Receive(Optional timeout As Integer = 10000) As Byte()
+        Assert.True(Connects(timeout), "no connection")
+        Dim accept = _accept
+        _accept = Nothing
         Using client = accept.Result, data As New MemoryStream()
             client.GetStream().ReadTimeout = 10000
             client.GetStream().CopyTo(data)

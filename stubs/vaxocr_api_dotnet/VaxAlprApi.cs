@@ -154,7 +154,7 @@ namespace vaxocr_api_dotnet
         private static readonly VaxAlprApi _engine = new VaxAlprApi();
         private static readonly List<string> _codeNames = new List<string>();
         private readonly Dictionary<int, Instance> _instances = new Dictionary<int, Instance>();
-        private int _lastId = -1;
+        private int _lastId;
         private OnNewPlateDelegate _callback;
 
         public static VaxAlprApi GetOcrInstance() => _engine;
@@ -256,7 +256,7 @@ namespace vaxocr_api_dotnet
         /// <summary>-1 removes every region.</summary>
         public void remove_polygon_roi(int id, int roi_id) => Get(id).Rois.RemoveAll(r => roi_id == -1 || r.Id == roi_id);
 
-        /// <summary>A frame is read only when at least threshold % of its pixels changed by more than block_size grey levels.</summary>
+        /// <summary>From now on a frame is read only when at least threshold % of its pixels changed by more than 32 grey levels.</summary>
         public void set_motion_detection(int id, int block_size, int threshold)
         {
             var instance = Get(id);

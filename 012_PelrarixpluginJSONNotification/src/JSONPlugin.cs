@@ -106,7 +106,7 @@ namespace Pelrarix.plugin.JSONNotification
                 result = result.Replace("$latitude$", "");
                 result = result.Replace("$longitude$", "");
             }
-            var buffer = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.Jpeg);
+            var buffer = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
             result = result.Replace("$sizeinbytes$", buffer.Length.ToString());
             var imagebase64 = Convert.ToBase64String(buffer);
             result = result.Replace("$image$", imagebase64);

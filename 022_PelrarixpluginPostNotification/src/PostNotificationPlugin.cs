@@ -107,7 +107,7 @@ namespace Pelrarix.plugin.PostNotification {
                 xmlString = xmlString.Replace("$latitude$","");
                 xmlString = xmlString.Replace("$longitude$","");
             }
-            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.JPEG);
+            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
             xmlString = xmlString.Replace("$sizeinbytes$", imageBytes.Length.ToString());
             var base64Image = Convert.ToBase64String(imageBytes);
             xmlString = xmlString.Replace("$base64jpeg$",base64Image);
@@ -143,7 +143,7 @@ namespace Pelrarix.plugin.PostNotification {
                 xmlString = xmlString.Replace("$latitude$", "");
                 xmlString = xmlString.Replace("$longitude$", "");
             }
-            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.JPEG);
+            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
             xmlString = xmlString.Replace("$sizeinbytes$", imageBytes.Length.ToString());
             var base64Image = Convert.ToBase64String(imageBytes);
             xmlString = xmlString.Replace("$base64jpeg$", base64Image);

@@ -29,8 +29,11 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 dbcmd.Transaction = trans;
 
-                dbcmd.CommandText = @"SELECT Id,PlateReaderId,ActuatorsId FROM HelixPlateReaders";
-                using (IDataReader reader = dbcmd.ExecuteReader())
+                dbcmd.CommandText = @"SELECT ""Id"",""PlateReaderId"",""ActuatorsId"" FROM ""HelixPlateReaders""";
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = dbcmd.ExecuteReader()) rows.Load(source);
+                using (IDataReader reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {
@@ -44,7 +47,7 @@ namespace Pelrarix.Core.Datastore.Migration
                             {
                                 dbcmd2.Transaction = trans;
 
-                                dbcmd2.CommandText = @"INSERT INTO ActuatorPlateReader VALUES (@Param1, @Param2)";
+                                dbcmd2.CommandText = @"INSERT INTO ""ActuatorPlateReader"" (""PlateReaderId"", ""ActuatorIds"") VALUES (@Param1, @Param2)";
                                 dbcmd2.AddParameter(@"@Param1", plateReaderType);
                                 dbcmd2.AddParameter(@"@Param2", actuatorIds);
 

@@ -31,8 +31,11 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 cmd.Transaction = trans;
 
-                cmd.CommandText = @"SELECT Id,ActuatorId FROM VaxALPR";
-                using (IDataReader r = cmd.ExecuteReader())
+                cmd.CommandText = @"SELECT ""Id"",""ActuatorId"" FROM ""VaxALPR""";
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = cmd.ExecuteReader()) rows.Load(source);
+                using (IDataReader r = rows.CreateDataReader())
                 {
                     while (r.Read())
                     {
@@ -45,7 +48,7 @@ namespace Pelrarix.Core.Datastore.Migration
                             {
                                 cmdMod.Transaction = trans;
 
-                                cmdMod.CommandText = @"UPDATE  VaxALPR SET ActuatorsId = @Param1 WHERE Id = @Param2";
+                                cmdMod.CommandText = @"UPDATE  ""VaxALPR"" SET ""ActuatorsId"" = @Param1 WHERE ""Id"" = @Param2";
                                 List<int> actuatorList = new List<int>();
                                 actuatorList.Add(actuatorId);
                                 Object actuatorListValue = converter.ToDB(actuatorList);

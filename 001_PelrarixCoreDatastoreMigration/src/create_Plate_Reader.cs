@@ -28,8 +28,11 @@ namespace Pelrarix.Core.Datastore.Migration
             {
                 selectCommand.Transaction = trans;
                 selectCommand.CommandText =
-                    "SELECT Id,VaxId,Prebuffer,Postbuffer,EnvironmentImagesNumber FROM VaxALPR ORDER BY Id";
-                using (var reader = selectCommand.ExecuteReader())
+                    "SELECT \"Id\",\"VaxID\",\"Prebuffer\",\"Postbuffer\",\"EnvironmentImagesNumber\" FROM \"VaxALPR\" ORDER BY \"Id\"";
+                // PostgreSQL runs one command at a time on a connection: the rows are read before they are updated.
+                var rows = new DataTable();
+                using (var source = selectCommand.ExecuteReader()) rows.Load(source);
+                using (var reader = rows.CreateDataReader())
                 {
                     while (reader.Read())
                     {
@@ -43,7 +46,7 @@ namespace Pelrarix.Core.Datastore.Migration
                         {
                             insertCommand.Transaction = trans;
                             insertCommand.CommandText =
-                                "INSERT INTO PlateReader VALUES (@Param1,@Param2,@Param3,@Param4,@Param5)";
+                                "INSERT INTO \"PlateReader\" VALUES (@Param1,@Param2,@Param3,@Param4,@Param5)";
                             insertCommand.AddParameter("@Param1", vaxId);
                             insertCommand.AddParameter("@Param2", "PCPelrarixReader");
                             insertCommand.AddParameter("@Param3", preBuffer);

@@ -54,62 +54,62 @@ Module AlprGlobal
     ''' ZalvinorAlprException if startup timed out or failed.
     ''' </summary>
     Public Sub CreateZalvinorALPRProc()
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Initializing ALPR asynchronous thread...")
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Initializing ALPR asynchronous thread...")
         _threadAlpr = New ThreadAlprAsynchro
         _threadAlpr.Initialize()
 
         WaitAlprAsyncThreadToStart()
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "ZalvinorALPR asynchro thread initialized OK")
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "ZalvinorALPR asynchro thread initialized OK")
     End Sub
 
     Public Sub LogConfigFileValues()
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "ZalvinorALPR configuration file loaded...")
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "ZalvinorALPR configuration file loaded...")
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "InstanceId                        : " & GetCfg.InstanceId())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "InstanceDescription               : " & GetCfg.InstanceDescription())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "RemoveFromDuplicateListTimeOut    : " & GetCfg.RemoveFromDuplicateListTimeOut)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "AlprConfidence                    : " & GetCfg.NumericUpDownMinConf)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "AlprMinCharConfidence             : " & GetCfg.AlprMinCharConfidence)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "InstanceId                        : " & GetCfg.InstanceId())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "InstanceDescription               : " & GetCfg.InstanceDescription())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "RemoveFromDuplicateListTimeOut    : " & GetCfg.RemoveFromDuplicateListTimeOut)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "AlprConfidence                    : " & GetCfg.NumericUpDownMinConf)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "AlprMinCharConfidence             : " & GetCfg.AlprMinCharConfidence)
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "TypeROI                           : " & GetCfg.TypeROI)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "NLeft                             : " & GetCfg.NLeft)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Ntop                              : " & GetCfg.Ntop)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "NWidth                            : " & GetCfg.NWidth)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "NHeight                           : " & GetCfg.NHeight)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "TypeROI                           : " & GetCfg.TypeROI)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "NLeft                             : " & GetCfg.NLeft)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Ntop                              : " & GetCfg.Ntop)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "NWidth                            : " & GetCfg.NWidth)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "NHeight                           : " & GetCfg.NHeight)
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Minimum Height                    : " & GetCfg.MinimumHeight)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Maximum Height                    : " & GetCfg.MaximumHeight)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Minimum Height                    : " & GetCfg.MinimumHeight)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Maximum Height                    : " & GetCfg.MaximumHeight)
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "AlprSynchroMode                   : " & GetCfg.AlprSynchroMode)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MPRecognitionPeriod               : " & GetCfg.MPRecognitionPeriod)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MinNumOccurrences                 : " & GetCfg.MinNumOccurrences)
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MaxNumOccurrences                 : " & GetCfg.MaxNumOccurrences)
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "ThresholdMotionDetection          : " & GetCfg.ThresholdMotionDetection)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "AlprSynchroMode                   : " & GetCfg.AlprSynchroMode)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MPRecognitionPeriod               : " & GetCfg.MPRecognitionPeriod)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MinNumOccurrences                 : " & GetCfg.MinNumOccurrences)
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MaxNumOccurrences                 : " & GetCfg.MaxNumOccurrences)
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "ThresholdMotionDetection          : " & GetCfg.ThresholdMotionDetection)
 
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "SavePlatesResults                 : " & GetCfg.SavePlatesResults())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "ResultsDirectoryPath              : " & GetCfg.ResultsDirectoryPath())
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "SavePlatesResults                 : " & GetCfg.SavePlatesResults())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "ResultsDirectoryPath              : " & GetCfg.ResultsDirectoryPath())
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "PublishToNetworkSocket            : " & GetCfg.PublishToNetworkSocket())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "PublishComputerIpAddress          : " & GetCfg.PublishComputerIpAddress())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "PublishPortNumber                 : " & GetCfg.PublishPortNumber())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "SingleVehicleMode                 : " & GetCfg.SingleVehicleMode())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "PublishToNetworkSocket            : " & GetCfg.PublishToNetworkSocket())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "PublishComputerIpAddress          : " & GetCfg.PublishComputerIpAddress())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "PublishPortNumber                 : " & GetCfg.PublishPortNumber())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "SingleVehicleMode                 : " & GetCfg.SingleVehicleMode())
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "BasePortNumber                    : " & GetCfg.BasePortNumber())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "BasePortNumber                    : " & GetCfg.BasePortNumber())
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "PublishToHttp                     : " & GetCfg.PublishToHttp())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "PublishURL                        : " & GetCfg.PublishURL())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "PublishToHttp                     : " & GetCfg.PublishToHttp())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "PublishURL                        : " & GetCfg.PublishURL())
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "BackgroundMode                    : " & GetCfg.BackgroundMode())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MinNumberCharacters               : " & GetCfg.MinNumberCharacters())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MaxNumberCharacters               : " & GetCfg.MaxNumberCharacters())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MaxSlopAngle                      : " & GetCfg.MaxSlopAngle())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "EnableReadDoubleLinePlate         : " & GetCfg.EnableReadDoubleLinePlate())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "MultiPlateImageReport             : " & GetCfg.MultiPlateImageReport())
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "CountryGrammarStrict              : " & GetCfg.CountryGrammarStrict())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "BackgroundMode                    : " & GetCfg.BackgroundMode())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MinNumberCharacters               : " & GetCfg.MinNumberCharacters())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MaxNumberCharacters               : " & GetCfg.MaxNumberCharacters())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MaxSlopAngle                      : " & GetCfg.MaxSlopAngle())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "EnableReadDoubleLinePlate         : " & GetCfg.EnableReadDoubleLinePlate())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "MultiPlateImageReport             : " & GetCfg.MultiPlateImageReport())
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "CountryGrammarStrict              : " & GetCfg.CountryGrammarStrict())
 
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "DifferentPlatesDistance           : " & GetCfg.DifferentPlatesDistance())
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "AnalyticsComplexity               : " & GetCfg.OcrComplexity() & "/" & GetCfg.FindPlateDepth())
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "EnableVehicleSpeedCalculation     : " & GetCfg.EnableVehicleSpeedCalculation())
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "DifferentPlatesDistance           : " & GetCfg.DifferentPlatesDistance())
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "AnalyticsComplexity               : " & GetCfg.OcrComplexity() & "/" & GetCfg.FindPlateDepth())
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "EnableVehicleSpeedCalculation     : " & GetCfg.EnableVehicleSpeedCalculation())
 
         ' Str puts a leading space before non-negative numbers and each value is followed by a
         ' comma, so 1.5 and 2 are logged as " 1.5, 2,".
@@ -117,27 +117,27 @@ Module AlprGlobal
         For Each speed As Double In GetCfg.SpeedCalibrationValues
             vstrSpeedCal += Str(speed).Replace(",", ".") & ","
         Next
-        TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "SpeedCalibrationValues            : " & vstrSpeedCal)
+        TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "SpeedCalibrationValues            : " & vstrSpeedCal)
 
         For Each roi As PointsList In GetCfg.GetROICollection
-            TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Begin ROI")
+            TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Begin ROI")
 			For Each p As Point In roi
-				TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, String.Format("   {0},{1}", p.X, p.Y))
+				TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, String.Format("   {0},{1}", p.X, p.Y))
 			Next
-			TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "End ROI")
+			TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "End ROI")
 		Next
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Begin Countries")
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Begin Countries")
 		For Each alprCountry As Country In GetCfg.GetAlprCountries
-			TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, String.Format("   {0}", alprCountry.Name))
+			TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, String.Format("   {0}", alprCountry.Name))
 		Next
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "End Countries")
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "End Countries")
 
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Begin USA States")
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Begin USA States")
 		For Each state As String In GetCfg.GetAlprStatesUSA
-			TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, String.Format("   {0}", state))
+			TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, String.Format("   {0}", state))
 		Next
-		TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "End USA States")
+		TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "End USA States")
 	End Sub
 
 	''' <summary>
@@ -225,7 +225,7 @@ Module AlprGlobal
 				Throw New ZalvinorAlprException(ZalvinorAlprErrorCode.ALPR_ERROR_ENGINE_CANT_INIT_THREAD, "Cannot initialize ZalvinorALPR asynchro thread. Timout !!")
 			End If
 		Else
-			TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, String.Format("Asynchronous ** Process launch time: {0} ms", (GetTime() - t0)))
+			TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, String.Format("Asynchronous ** Process launch time: {0} ms", (GetTime() - t0)))
 			Dim iErrorCode As Integer = _threadAlpr.GetThreadExitCode()
 			' When startup finished in time, any exit code other than ALPR_SUCCESS is thrown as
 			' its own error code.

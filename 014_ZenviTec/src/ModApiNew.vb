@@ -8,7 +8,7 @@ Module ModApiNew
 
     Private _bInited As Boolean = False
     Private _alprConfig As New AlprConfigDoc
-    Private _alprEngine As New ZalvinorAlprOper
+    Private _alprEngine As New VaxAlprOper
 
     ''' <summary>
     ''' Returns ALPR_SUCCESS or an error code and never throws. A second call made before
@@ -26,18 +26,18 @@ Module ModApiNew
 
             _bInited = False
             AlprGlobal.InitGlobals(my_log)
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "------------------------------------------------------------------------------------")
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "------------------------------------------------------------------------------------")
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Initializing ZalvinorALPR... ")
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Configuration file: " & config_file)
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "------------------------------------------------------------------------------------")
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "------------------------------------------------------------------------------------")
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Initializing ZalvinorALPR... ")
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Configuration file: " & config_file)
 
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, String.Format("Loading configuration file: {0}", config_file))
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, String.Format("Loading configuration file: {0}", config_file))
             _alprConfig.Load(config_file)
 
             ' ShutdownNew sets the engine to Nothing, so a new one is needed when initializing
             ' again after a shutdown.
             If _alprEngine Is Nothing Then
-                _alprEngine = New ZalvinorAlprOper
+                _alprEngine = New VaxAlprOper
             End If
             _alprEngine.InitializeOCR(_alprConfig)
 
@@ -45,12 +45,12 @@ Module ModApiNew
             Return ZalvinorAlprErrorCode.ALPR_SUCCESS
         Catch ex As ZalvinorAlprException
             error_code = ex.GetErrorCode()
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_ERROR, String.Format("Initialize[]: From ZalvinorAlpr: Expected exception caught: {0}. Error code {1}", ex.Message, error_code))
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_ERROR, String.Format("Initialize[]: From ZalvinorAlpr: Expected exception caught: {0}. Error code {1}", ex.Message, error_code))
         Catch ex2 As VxImageException
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_TERMINAL, "Initialize[]: From BeldeNix: Expected exception caught: " & ex2.Message)
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_FATAL, "Initialize[]: From BeldeNix: Expected exception caught: " & ex2.Message)
         Catch ex3 As Exception
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_TERMINAL, "Initialize[]: From ZalvinorAlpr: Unexpected exception caught: " & ex3.Message)
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_TERMINAL, "TRAZA: " & ex3.StackTrace)
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_FATAL, "Initialize[]: From ZalvinorAlpr: Unexpected exception caught: " & ex3.Message)
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_FATAL, "TRAZA: " & ex3.StackTrace)
         End Try
 
         ' Reached only after a failure, so the partly initialized engine is shut down before the
@@ -61,7 +61,7 @@ Module ModApiNew
 
     Public Sub ShutdownNew()
         Try
-            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_INFORMATIVE, "Shutting down ZalvinorALPR")
+            AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_INFO, "Shutting down ZalvinorALPR")
 
             If _alprEngine IsNot Nothing Then
                 _alprEngine.ShutdownOCR()
@@ -71,7 +71,7 @@ Module ModApiNew
             _bInited = False
         Catch ex As Exception
             If AlprGlobal.TraceLog IsNot Nothing Then
-                AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_LEVEL_TERMINAL, "Shutdown[]: From ZalvinorAlpr: Unexpected exception caught: " & ex.Message)
+                AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_FATAL, "Shutdown[]: From ZalvinorAlpr: Unexpected exception caught: " & ex.Message)
             End If
         Finally
             If _bInited Then

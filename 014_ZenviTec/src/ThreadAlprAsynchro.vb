@@ -51,7 +51,7 @@ Friend Class ThreadAlprAsynchro
     ''' </summary>
     Public Function Destroy() As Boolean
         If Me._thread IsNot Nothing Then
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "ALPR thread marked to die...")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "ALPR thread marked to die...")
             Me._bRunning = False
             If (Not JoinEx(Me._bExited, JOIN_THREAD_TIMEOUT)) Then
                 Me._thread.Abort()
@@ -116,7 +116,7 @@ Friend Class ThreadAlprAsynchro
                 Me._result_plates.Add(alpr_plates(idx))
             Next
             If (Me._result_plates.Count > 25) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_04, "No process is retrieving plates from VaxALPR SDK... Pending results above 25 plates")
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "No process is retrieving plates from VaxALPR SDK... Pending results above 25 plates")
                 Return False
             End If
         End SyncLock
@@ -130,13 +130,13 @@ Friend Class ThreadAlprAsynchro
     ''' </summary>
     Private Function InitAlprAsynchro() As Boolean
         Try
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Making CreateOCRProc()...")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Making CreateOCRProc()...")
             CreateOCRProc()
 
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Create ALPR asynchronous process")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Create ALPR asynchronous process")
             _alprProcess = New ProcPlateAsynchro()
 
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Initializing VaxOCR")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Initializing VaxOCR")
             If (Not VaxAlprMod.InitializeOCRProc()) Then
                 Throw New VaxAlprException(5, "Cannot initialize VaxALPR OCR Engine")
             End If
@@ -202,8 +202,8 @@ Friend Class ThreadAlprAsynchro
             ' Next iteration
             Me._bPrevProcSynchro = Me._bProcSynchro
         Catch ex As Exception
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "OnLoopAlprAsynchro[] thread: ProcPlatesSynchro() => Unexpected exception caught: " & ex.Message)
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Stack-Trace: " & ex.StackTrace)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OnLoopAlprAsynchro[] thread: ProcPlatesSynchro() => Unexpected exception caught: " & ex.Message)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Stack-Trace: " & ex.StackTrace)
             Me._threadExitError = EnumVaxAlprException.ERROR_UNKNOWN_EXCEPTION
         End Try
     End Sub
@@ -229,8 +229,8 @@ Friend Class ThreadAlprAsynchro
             async_frame = _alprProcess.ExtractMultiplePlates(AlprConfigDoc.EnumSynchroMode.SYNCHRO_FREE_FLOW, 0)
 
         Catch ex As Exception
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "OnLoopAlprAsynchro[] thread: ProcessPlatesAsynchro() => Unexpected exception caught: " & ex.Message)
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Stack-Trace: " & ex.StackTrace)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OnLoopAlprAsynchro[] thread: ProcessPlatesAsynchro() => Unexpected exception caught: " & ex.Message)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Stack-Trace: " & ex.StackTrace)
             Me._threadExitError = EnumVaxAlprException.ERROR_UNKNOWN_EXCEPTION
         End Try
     End Sub
@@ -281,8 +281,8 @@ Friend Class ThreadAlprAsynchro
             ' Next iteration
             Me._bPrevProcSynchro = Me._bProcSynchro
         Catch ex As Exception
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "OnLoopAlprAsynchro[] thread: ProcessPlatesAsyncSync() => Unexpected exception caught: " & ex.Message)
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Stack-Trace: " & ex.StackTrace)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OnLoopAlprAsynchro[] thread: ProcessPlatesAsyncSync() => Unexpected exception caught: " & ex.Message)
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Stack-Trace: " & ex.StackTrace)
             Me._threadExitError = EnumVaxAlprException.ERROR_UNKNOWN_EXCEPTION
         End Try
     End Sub
@@ -298,7 +298,7 @@ Friend Class ThreadAlprAsynchro
         Me._threadExitError = 0
         Me._bRunning = False
 
-        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Entering asynchronous ALPR loop!")
+        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Entering asynchronous ALPR loop!")
 
         Me._bRunning = InitAlprAsynchro()
 
@@ -329,7 +329,7 @@ Friend Class ThreadAlprAsynchro
 
             ' There is no retry: any processing error stops the thread.
             If (Me._threadExitError <> 0) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_04, "Exception caught in VaxALPR loop: ")
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "Exception caught in VaxALPR loop: ")
                 Exit While
             End If
 
@@ -337,7 +337,7 @@ Friend Class ThreadAlprAsynchro
             If (async_frame IsNot Nothing) Then
                 If (async_frame.GetNumPlates > 0) Then
                     If Not Me.AddPlateResults(async_frame.GetPlates) Then
-                        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Exiting asynchronous ALPR loop because nobody is retrieving plates...")
+                        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Exiting asynchronous ALPR loop because nobody is retrieving plates...")
                         Exit While
                     End If
                 End If
@@ -345,7 +345,7 @@ Friend Class ThreadAlprAsynchro
             If (sync_frame IsNot Nothing) Then
                 If (sync_frame.GetNumPlates > 0) Then
                     If Not Me.AddPlateResults(sync_frame.GetPlates) Then
-                        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Exiting synchronous ALPR loop because nobody is retrieving plates...")
+                        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Exiting synchronous ALPR loop because nobody is retrieving plates...")
                         Exit While
                     End If
                 End If
@@ -355,8 +355,8 @@ Friend Class ThreadAlprAsynchro
             Thread.Sleep(1)
         End While
 
-        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Exiting asynchronous ALPR loop...")
-        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Stopping OCR...")
+        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Exiting asynchronous ALPR loop...")
+        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Stopping OCR...")
         ' Also runs when initialisation failed.
         ShutdownOCRProc()
         ' Set last, so HasExited becomes True only after the OCR has been shut down.

@@ -44,17 +44,17 @@ Public Class VaxAlpr
             ' Logging is skipped when TraceLog is Nothing, so the handler itself cannot throw for
             ' that reason.
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_04, "GetMetrics[]: From VaxAlpr: Expected exception caught: " & ex_1.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "GetMetrics[]: From VaxAlpr: Expected exception caught: " & ex_1.Message)
             End If
         Catch err As VxImageException
             Dim err_1 As VxImageException = err
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_02, "GetMetrics[]: From BeldeNix: Expected exception caught: " & err_1.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "GetMetrics[]: From BeldeNix: Expected exception caught: " & err_1.Message)
             End If
         Catch ex_2 As Exception
             Dim ex_3 As Exception = ex_2
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_02, "GetMetrics[]: From VaxAlpr: Unexpected exception caught: " & ex_3.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "GetMetrics[]: From VaxAlpr: Unexpected exception caught: " & ex_3.Message)
             End If
         End Try
         Return Nothing
@@ -69,17 +69,17 @@ Public Class VaxAlpr
         Catch ex As VaxAlprException
             Dim ex_1 As VaxAlprException = ex
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_04, "ResetMetrics[]: From VaxAlpr: Expected exception caught: " & ex_1.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "ResetMetrics[]: From VaxAlpr: Expected exception caught: " & ex_1.Message)
             End If
         Catch err As VxImageException
             Dim err_1 As VxImageException = err
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_02, "ResetMetrics[]: From BeldeNix: Expected exception caught: " & err_1.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "ResetMetrics[]: From BeldeNix: Expected exception caught: " & err_1.Message)
             End If
         Catch ex_2 As Exception
             Dim ex_3 As Exception = ex_2
             If (TraceLog IsNot Nothing) Then
-                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG_02, "ResetMetrics[]: From VaxAlpr: Unexpected exception caught: " & ex_3.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_DEBUG, "ResetMetrics[]: From VaxAlpr: Unexpected exception caught: " & ex_3.Message)
             End If
         End Try
     End Sub

@@ -1,3 +1,4 @@
+Option Strict On
 Imports System.IO
 Imports ZenviTec.AlprGlobal
 Imports ZenviTec.AlprMmc
@@ -105,7 +106,7 @@ Friend Module ModApiOld
             LoadConfigFile(Path.GetFullPath(config_file))
 
             'Create VaxALPR processes
-            CreateVaxALPRProc()
+            CreateZalvinorALPRProc()
 
             ' Set only after the config and processes are both up, so a failure part way through
             ' leaves the module uninitialized.
@@ -124,12 +125,12 @@ Friend Module ModApiOld
 
         Catch vxImgEx As VxImageException
 
-            TraceLog.AddLog(VaxLogLevel.Log_Critical, "Initialize[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
+            TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "Initialize[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
 
         Catch ex As Exception
 
-            TraceLog.AddLog(VaxLogLevel.Log_Critical, "Initialize[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
-            TraceLog.AddLog(VaxLogLevel.Log_Critical, "TRAZA: " & ex.StackTrace)
+            TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "Initialize[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
+            TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "TRAZA: " & ex.StackTrace)
 
         End Try
 
@@ -175,13 +176,13 @@ Friend Module ModApiOld
         Catch vxImgEx As VxImageException
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "Shutdown[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "Shutdown[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
             End If
 
         Catch ex As Exception
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "Shutdown[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "Shutdown[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
             End If
 
         Finally
@@ -219,7 +220,7 @@ Friend Module ModApiOld
         Catch ex As Exception
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "IsOn[]: From VaxAlpr IsOn(): Unexpected exception caught: " & ex.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "IsOn[]: From VaxAlpr IsOn(): Unexpected exception caught: " & ex.Message)
             End If
 
         End Try
@@ -250,7 +251,7 @@ Friend Module ModApiOld
         Catch ex As Exception
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "SignalEngine[]: Unexpected exception caught: " & ex.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "SignalEngine[]: Unexpected exception caught: " & ex.Message)
             End If
 
         End Try
@@ -294,14 +295,14 @@ Friend Module ModApiOld
         Catch vxImgEx As VxImageException
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "ProcessFrameAsynchro[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "ProcessFrameAsynchro[]: From BeldeNix: Expected exception caught: " & vxImgEx.Message)
             End If
 
         Catch ex As Exception
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "ProcessFrameAsynchro[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "TRACE: " & ex.StackTrace)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "ProcessFrameAsynchro[]: From VaxAlpr: Unexpected exception caught: " & ex.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "TRACE: " & ex.StackTrace)
             End If
 
         End Try
@@ -334,7 +335,7 @@ Friend Module ModApiOld
         Catch ex As Exception
 
             If TraceLog IsNot Nothing Then
-                TraceLog.AddLog(VaxLogLevel.Log_Critical, "GetPlates[]: Unexpected exception caught: " & ex.Message)
+                TraceLog.AddLog(VaxLogLevel.LOG_FATAL, "GetPlates[]: Unexpected exception caught: " & ex.Message)
             End If
 
         End Try
@@ -342,4 +343,96 @@ Friend Module ModApiOld
         Return Nothing
 
     End Function
+End Module
+
+''' <summary>
+''' Module-level state, so one metrics manager and one OCR object serve the whole process.
+''' </summary>
+Module VaxAlprMod
+    ''' <summary>
+    ''' Created once and never replaced. Reset clears it instead.
+    ''' </summary>
+    Private _alprMetrics As AlprMetricsManager = New AlprMetricsManager()
+    Private _ocr As VaxOcr1 = Nothing
+
+    Public ReadOnly Property GetMetricsMng As AlprMetricsManager
+        Get
+            Return _alprMetrics
+        End Get
+    End Property
+
+    Public Function CloneMetrics() As AlprMetrics
+        Return _alprMetrics.GetMetrics()
+    End Function
+
+    Public Sub CreateOCRProc()
+        _ocr = New VaxOcr1
+    End Sub
+
+    ''' <summary>
+    ''' Returns False when CreateOCRProc has not been called or the OCR was already shut down.
+    ''' </summary>
+    Public Function InitializeOCRProc() As Boolean
+        If _ocr IsNot Nothing Then
+            Return _ocr.InitializeOCR()
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Clearing _ocr makes later calls no-ops and makes FindPlateOCR return Nothing.
+    ''' </summary>
+    Public Sub ShutdownOCRProc()
+        If _ocr IsNot Nothing Then
+            _ocr.ShutdownOCR()
+            _ocr = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Returns Nothing when no OCR exists or the image type is not JPEG, RGB or GRAY8. ocr_time is
+    ''' set by the OCR call.
+    ''' </summary>
+    Public Function FindPlateOCR(ByVal vx_image As VxImage, ByRef ocr_time As Double) As List(Of AlprPlate)
+        Dim alpr_plate_results As List(Of AlprPlate)
+
+        If _ocr IsNot Nothing Then
+            Select Case vx_image.GetImageType
+                Case VxImage.ImageType.VX_JPEG
+
+                    alpr_plate_results = _ocr.FindPlateJPEG(vx_image.GetImageBytes,
+                                                            vx_image.Width,
+                                                            vx_image.Height,
+                                                            ocr_time)
+                    Return alpr_plate_results
+
+                Case VxImage.ImageType.VX_RGB
+
+                    alpr_plate_results = _ocr.FindPlateRGB(vx_image.GetImageBytes,
+                                                           vx_image.Width,
+                                                           vx_image.Height,
+                                                           ocr_time)
+                    Return alpr_plate_results
+
+                Case VxImage.ImageType.VX_GRAY8
+
+                    alpr_plate_results = _ocr.FindPlateGray8(vx_image.GetImageBytes,
+                                                             vx_image.Width,
+                                                             vx_image.Height,
+                                                             ocr_time)
+                    Return alpr_plate_results
+
+            End Select
+        End If
+
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Returns 0.0 while no OCR exists.
+    ''' </summary>
+    Public Function GetMotionDetectionPercentage() As Double
+        Return If(_ocr IsNot Nothing, _ocr.GetMotionDetectionPercentage(), 0.0)
+    End Function
+
 End Module

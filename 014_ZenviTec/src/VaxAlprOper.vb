@@ -48,11 +48,11 @@ Class VaxAlprOper
     ''' </summary>
     Public Sub ShutdownOCR()
         If (Not Me._isRunning) Then
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "VaxALPR is not running")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "VaxALPR is not running")
             Return
         End If
 
-        TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Shutting down OCR...")
+        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Shutting down OCR...")
         Me._isRunning = False
 
         If (Me._ocrAsyncID > -1) Then
@@ -80,11 +80,11 @@ Class VaxAlprOper
     Private Sub find_plate_ocr(ByVal id_ocr As Integer, ByVal vx_image As VxImage)
 
         Select Case vx_image.GetImageType
-            Case VxImage.ImageType.GRAY8
+            Case VxImage.ImageType.VX_GRAY8
                 Me._engine.read_plate_gray8(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes, vx_image.GetTimeStamp)
-            Case VxImage.ImageType.RGB
+            Case VxImage.ImageType.VX_RGB
                 Me._engine.read_plate_rgb(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes, vx_image.GetTimeStamp)
-            Case VxImage.ImageType.JPEG
+            Case VxImage.ImageType.VX_JPEG
                 Me._engine.read_plate_jpeg(id_ocr, vx_image.GetImageBytes, vx_image.GetTimeStamp)
         End Select
 
@@ -119,7 +119,7 @@ Class VaxAlprOper
             Dim max_num_chars As Integer = obj_config.MaxNumberCharacters
             Dim id_state() As Integer = Nothing
 
-            TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "Initializing OCR engine...")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Initializing OCR engine...")
 
             If num_countries > 0 Then
                 ReDim id_country(num_countries - 1)
@@ -199,9 +199,9 @@ Class VaxAlprOper
                     Me._engine.set_motion_detection(errorcode, 32, CInt(obj_config.ThresholdMotionDetection))
                 End If
 
-                TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "OCR engine initialization... OK")
+                TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OCR engine initialization... OK")
             Else
-                TraceLog.AddLog(VaxLogLevel.LOG_TO_CONSOLE, "OCR engine initialization... FAILED")
+                TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OCR engine initialization... FAILED")
                 ' Caught below and rewrapped, so the engine code reaches the caller only inside
                 ' the message text.
                 Throw New Exception("Error code: " & errorcode.ToString)

@@ -25,7 +25,7 @@ Friend Class VaxOcr1
             Dim num_states_usa As Integer = GetCfg.GetNumAlprStatesUSA
             Dim max_chars As Integer = GetCfg.MaxNumberCharacters
             Dim c_states As Integer() = Nothing
-            TraceLog.AddLog(VaxLogLevel.LOG_LEVEL_INFO, "Initializing OCR engine...")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Initializing OCR engine...")
             ' Cleared first so that a failed initialization leaves the wrapper marked as not
             ' running.
             _isRunning = False
@@ -90,9 +90,9 @@ Friend Class VaxOcr1
 
             End If
             If _isRunning Then
-                TraceLog.AddLog(VaxLogLevel.LOG_LEVEL_INFO, "OCR engine initialization... OK")
+                TraceLog.AddLog(VaxLogLevel.LOG_INFO, "OCR engine initialization... OK")
             Else
-                TraceLog.AddLog(VaxLogLevel.LOG_LEVEL_ERROR, "OCR engine initialization... FAILED")
+                TraceLog.AddLog(VaxLogLevel.LOG_ERROR, "OCR engine initialization... FAILED")
                 Throw New Exception("Error code: " & _ocrID.ToString)
             End If
         Catch ex As Exception
@@ -108,10 +108,10 @@ Friend Class VaxOcr1
         ' Calling this again, or before initialization, only logs a message. The flag is cleared
         ' before the engine call.
         If _isRunning = False Then
-            TraceLog.AddLog(VaxLogLevel.LOG_LEVEL_INFO, "VaxALPR is not running")
+            TraceLog.AddLog(VaxLogLevel.LOG_INFO, "VaxALPR is not running")
             Exit Sub
         End If
-        TraceLog.AddLog(VaxLogLevel.LOG_LEVEL_INFO, "Shutting down OCR...")
+        TraceLog.AddLog(VaxLogLevel.LOG_INFO, "Shutting down OCR...")
         _isRunning = False
         _engine.shutdown(_ocrID)
     End Sub

@@ -2,7 +2,9 @@
 // the members that 014 ZenviTec, 016 TeltaTia and 024 DalbeTra call, from three generations of the API, and
 // reads plates only in the block code that PlateCode.cs documents; the plate's country is the first country
 // the instance was initialized with. An instance is synchronous (a read's plates are fetched with
-// get_plate_info) or asynchronous: there each read plate is counted, and once it has been read the configured
+// get_plate_info) or asynchronous (the 21-argument initialize says which; the 19-argument one makes it
+// asynchronous when a results callback has been set, as 014's VaxAlprOper does, and synchronous otherwise, as 014's
+// VaxOcr1 reads): there each read plate is counted, and once it has been read the configured
 // minimum number of times within the recognition period it is handed to the results callback, from within the
 // read that completed it, with that frame's image; the same plate (closer than the different-plates distance)
 // is not handed on again within the duplicate timeout (milliseconds in the 19-argument initialize, seconds in
@@ -186,7 +188,7 @@ namespace vaxocr_api_dotnet
             int plates_distance, int min_height, int max_height, int min_confidence, int min_char_confidence,
             bool grammar_strict, int min_chars, int max_chars, int max_slope, int background_mode,
             bool read_double_line, int ocr_complexity, int find_plate_depth, int gpu_index)
-            => Create(true, countries, num_countries, states, num_states, duplicate_timeout_ms, plates_distance,
+            => Create(_callback != null, countries, num_countries, states, num_states, duplicate_timeout_ms, plates_distance,
                 min_height, max_height, min_confidence, min_char_confidence, min_chars, max_chars);
 
         public int initialize(enumOperMode mode, int[] countries, int num_countries, int[] states, int num_states,

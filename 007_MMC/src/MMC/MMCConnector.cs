@@ -13,6 +13,7 @@ using BeldeNix;
 using NLog;
 using System.Net.Sockets;
 using HttpClient = Pelrarix.Common.Http.HttpClient;
+using Logger = NLog.Logger;
 using System.Collections.Generic;
 
 namespace MMC
@@ -136,8 +137,8 @@ namespace MMC
 
         private ImageType GetImageTypeByDirection(TypeVehicleDirection direction)
         {
-            if (direction == TypeVehicleDirection.R2LOwbound ||
-                direction == TypeVehicleDirection.L2ROutbound)
+            if (direction == TypeVehicleDirection.R2L_OUTBOUND ||
+                direction == TypeVehicleDirection.L2R_OUTBOUND)
             {
                 return ImageType.Frontal;
             }

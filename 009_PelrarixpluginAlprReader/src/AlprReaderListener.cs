@@ -9,6 +9,7 @@ using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Common.TPL;
 using Pelrarix.Core.PlateReaders.Events;
 using SyriRen;
+using Logger = NLog.Logger;
 
 namespace Pelrarix.plugin.AlprReader
 {
@@ -46,6 +47,7 @@ namespace Pelrarix.plugin.AlprReader
             {
                 // Start a worker thread which will host the listening socket; when
                 // the listener is stopped it closes the socket and exits.
+                _isRunning = true;
                 _task = Task.Run(() => { this.InnerStart(); }).LogExceptions();
             }
         }
@@ -60,10 +62,10 @@ namespace Pelrarix.plugin.AlprReader
         private void InnerStart()
         {
             Thread.Sleep(5000);
+            if (!_isRunning) return;
 
             int port = Convert.ToInt32(_configService.GetValue("AlprReaderPort", 9100, true));
 
-            _isRunning = true;
             var hostEntry = Dns.GetHostEntry(Dns.GetHostName());
             try
             {
@@ -71,7 +73,6 @@ namespace Pelrarix.plugin.AlprReader
                 _listener = new Socket(localEndPoint.Address.AddressFamily, SocketType.Stream, ProtocolType.Tcp);
                 _listener.Bind(localEndPoint);
                 this._logger.Info("Socket open on port: {0}", port);
-                _isRunning = true;
             }
             catch (Exception e)
             {

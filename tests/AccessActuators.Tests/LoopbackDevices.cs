@@ -116,7 +116,7 @@ namespace AccessActuators.Tests
                         var identity = (HttpListenerBasicIdentity)context.User.Identity;
                         using (var reader = new StreamReader(context.Request.InputStream))
                             lock (Requests)
-                                Requests.Add((context.Request.HttpMethod, context.Request.Url.AbsolutePath, reader.ReadToEnd(),
+                                Requests.Add((context.Request.HttpMethod, context.Request.Url.PathAndQuery, reader.ReadToEnd(),
                                               identity.Name, identity.Password));
                         context.Response.StatusCode = Status;
                         context.Response.Close();

@@ -13,6 +13,8 @@ using Pelrarix.plugin.HelixServer.Events;
 using Pelrarix.plugin.HelixServer.Services.Cameras;
 using Pelrarix.plugin.HelixServer.Services.Plates;
 using SyriRen;
+using Logger = NLog.Logger;
+using PlateAuthorizedEvent = Pelrarix.Core.PlateReaders.Events.PlateAuthorizedEvent;
 
 namespace Pelrarix.plugin.EvroNor
 {

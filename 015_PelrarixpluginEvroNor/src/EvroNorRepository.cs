@@ -8,6 +8,10 @@ namespace Pelrarix.plugin.EvroNor
         ReaderToDeviceModel GetByPlateReader(int id);
     }
 
+    public interface IEvroNorRepository : IBasicRepository<EvroNorModel>
+    {
+    }
+
     public interface IReaderToDeviceService
     {
         ReaderToDeviceModel GetByPlateReader(int id);

@@ -31,7 +31,7 @@ namespace Pelrarix.plugin.EvroNor.API.VxCameras
             foreach (var resource in resurces)
             {
                 var camera =
-                    camars.Where(s => s.PlateReaderId == resource.PlateReaderId && s.Type == CameraType.Anpr)
+                    camars.Where(s => s.PlateReaderId == resource.PlateReaderId && s.Type == CameraType.Reader)
                         .SingleOrDefault();
 
                 if (camera != null)

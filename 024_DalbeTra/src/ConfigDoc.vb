@@ -122,7 +122,7 @@ Public Class ConfigDoc
         Dim ms As New MemoryStream()
         Dim formatter As New BinaryFormatter()
         formatter.Serialize(ms, obj)
-        Dim buff As Byte() = ms.GetBuffer()
+        Dim buff As Byte() = ms.ToArray()
         ms.Close()
 
         Return buff

@@ -257,6 +257,8 @@ Public Class ExportConfig
         save_entry("MinNumOccurrences", ptr_config.MinNumOccurrences.ToString, Nothing)
         save_entry("MaxNumOccurrences", ptr_config.MaxNumOccurrences.ToString, Nothing)
         save_entry("MultiPlateImageReport", ptr_config.MultiPlateImageReport.ToString, Nothing)
+        save_entry("OcrCpuGreed", ptr_config.OcrCpuGreed.ToString, Nothing)
+        save_entry("DifferentPlatesDistance", ptr_config.DifferentPlatesDistance.ToString, Nothing)
         save_entry("SingleVehicleMode:False", Nothing, Nothing)
 
 

@@ -386,11 +386,10 @@ Public Class FormSetup
         ButtonDeleteCountry.Enabled = enable_del
         ButtonUpCountry.Enabled = enable_del And enable_up
         ButtonDownCountry.Enabled = enable_del And enable_down
-        ButtonAddCountry.Enabled = enable_add
-        ' Add is enabled only when an available item is selected and not already chosen. This
-        ' keeps duplicates out of the selected list.
+        ' Add is enabled only below the limit of 6 entries, when an available item is selected and
+        ' not already chosen. This keeps duplicates out of the selected list.
         If (LBCountriesAvailable.SelectedItem IsNot Nothing) Then
-            ButtonAddCountry.Enabled = Not LBCountriesSelected.Items.Contains(LBCountriesAvailable.SelectedItem.ToString())
+            ButtonAddCountry.Enabled = enable_add AndAlso Not LBCountriesSelected.Items.Contains(LBCountriesAvailable.SelectedItem.ToString())
         Else
             ButtonAddCountry.Enabled = False
         End If
@@ -413,9 +412,8 @@ Public Class FormSetup
         ButtonDeleteStateUSA.Enabled = enable_del
         ButtonUpStateUSA.Enabled = enable_del And enable_up
         ButtonDownStateUSA.Enabled = enable_del And enable_down
-        ButtonAddStateUSA.Enabled = enable_add
         If (LBStatesUsaAvailable.SelectedItem IsNot Nothing) Then
-            ButtonAddStateUSA.Enabled = Not LBStateUsaSelected.Items.Contains(LBStatesUsaAvailable.SelectedItem.ToString())
+            ButtonAddStateUSA.Enabled = enable_add AndAlso Not LBStateUsaSelected.Items.Contains(LBStatesUsaAvailable.SelectedItem.ToString())
         Else
             ButtonAddStateUSA.Enabled = False
         End If

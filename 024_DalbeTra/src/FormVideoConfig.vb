@@ -205,15 +205,15 @@ Public Class FormVideoConfig
             ' Any InputConfig value added later needs a case here, or source_iface_flags stays
             ' Nothing when it is indexed.
             Select Case sd_selected_item.InputConfig
-                Case EnumSourceInputConfig.CONFIG_NONE
+                Case EnumSourceInputConfig.NONE
                     source_iface_flags = CAM_LINK_SOURCE_IFACE_FLAGS
-                Case EnumSourceInputConfig.CONFIG_IF_FILE
+                Case EnumSourceInputConfig.VIDEOFILE
                     source_iface_flags = FILE_SOURCE_IFACE_FLAGS
-                Case EnumSourceInputConfig.CONFIG_IF_UNCOMPRESSED
+                Case EnumSourceInputConfig.IPCAMERA
                     source_iface_flags = UNCOMPRESSED_SOURCE_IFACE_FLAGS
-                Case EnumSourceInputConfig.CONFIG_IP_RTSP
+                Case EnumSourceInputConfig.CAMERAID
                     source_iface_flags = RTSP_CAMERA_SOURCE_IFACE_FLAGS
-                Case EnumSourceInputConfig.CONFIG_IP_ICAMERA
+                Case EnumSourceInputConfig.VMS
                     source_iface_flags = IP_ICAMERA_SOURCE_IFACE_FLAGS
             End Select
 
@@ -605,7 +605,7 @@ Public Class FormVideoConfig
 
             ' The +1 makes the end pixel inclusive. The crop is grayscale, and repeated zooms crop
             ' the already-cropped frame.
-            _imageFrame = _imageFrame.CreateImageRegion(New Rectangle(startPos.X, startPos.Y, endPos.X - startPos.X + 1, endPos.Y - startPos.Y + 1), VxImage.ImageType.Grayscale)
+            _imageFrame = _imageFrame.CreateImageRegion(New Rectangle(startPos.X, startPos.Y, endPos.X - startPos.X + 1, endPos.Y - startPos.Y + 1), VxImage.ImageType.VX_GRAY8)
             PBVideoLive.Image = _imageFrame.CreateBitmapWrapper()
 
             LabelVideoLive.Text = String.Format("Image Resolution: {0}x{1} pixels", _imageFrame.Width, _imageFrame.Height)

@@ -67,14 +67,6 @@ Public Class MainForm
         update_file_name_label()
         LBPlates.Items.Clear()
 
-        '# Load file if available
-        Dim args As String() = System.Environment.GetCommandLineArgs()
-        ' args(0) is the executable path, and the first real argument is taken as a file to load.
-        ' The file is loaded before the container is built.
-        If args.Length > 1 Then
-            load_alpr_lite_file(args(1))
-        End If
-
         Dim startInfo As Pelrarix.Common.EnvironmentInfo.StartupContext = New StartupContext(Environment.GetCommandLineArgs())
 
         PelrarixLogger.Register(startInfo, "vxplateslite", False, False)
@@ -93,6 +85,14 @@ Public Class MainForm
             ' MainForm_Closing does not run.
             Environment.Exit(-1)
         End Try
+
+        '# Load file if available
+        Dim args As String() = System.Environment.GetCommandLineArgs()
+        ' args(0) is the executable path, and the first real argument is taken as a file to load.
+        ' The file is loaded once the container is built, since loading may save and export it.
+        If args.Length > 1 Then
+            load_alpr_lite_file(args(1))
+        End If
     End Sub
 
 
@@ -165,8 +165,8 @@ Public Class MainForm
         setup_form.DocToForm(_config, license_status)
         If setup_form.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' This compares the configurations before the old one is replaced. An unchanged
-            ' configuration clears the modified flag.
-            _bMustSave = Not _config.Equals(setup_form.GetConfig)
+            ' configuration keeps a pending modified flag.
+            _bMustSave = _bMustSave Or Not _config.Equals(setup_form.GetConfig)
             _config = setup_form.GetConfig
         End If
         Me.update_file_name_label()
@@ -202,7 +202,7 @@ Public Class MainForm
         Else
             ' The list index is used directly as the record index, so LBPlates and _records must
             ' always hold the same entries in the same order.
-            display_license_plate_info(_records.Item(LBPlates.SelectedIndex))
+            display_license_plate_info(_records(LBPlates.SelectedIndex))
         End If
     End Sub
 
@@ -237,7 +237,7 @@ Public Class MainForm
                         ' This counts only frames passed to the OCR. It is reset on each start.
                         _num_frames += 1
                         _ocr.FindPlateOCR(img)
-                        Dim plates As List(Of AlprPlate) = _ocr.plates
+                        Dim plates As List(Of AlprPlate) = _ocr.get_plates()
                         For i As Integer = 0 To plates.Count - 1
 
                             ' Reorganize records if we reached the history size
@@ -589,9 +589,9 @@ Public Class MainForm
             Dim UiDirection As String = "Unknown"
             ' Any direction other than closer or farther is shown as "Unknown".
             Select Case alpr_plate.VehicleDirection
-                Case TypeVehicleDirection.VEH_DIR_CLOSER
+                Case TypeVehicleDirection.GETTING_CLOSER
                     UiDirection = "Closer"
-                Case TypeVehicleDirection.VEH_DIR_FARTHER
+                Case TypeVehicleDirection.GETTING_FARTHER
                     UiDirection = "Farther"
             End Select
             LabelVehicleDirection.Text = UiDirection

@@ -68,15 +68,15 @@ Friend Class VaxAlprOper
     Dim number_of_plates As Integer = 0
     Select Case vx_image.GetImageType()
 
-      Case VxImage.ImageType.IMT_GRAY8
+      Case VxImage.ImageType.VX_GRAY8
         number_of_plates = _engine.read_plate_gray8(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
         Exit Select
 
-      Case VxImage.ImageType.IMT_COLOR
+      Case VxImage.ImageType.VX_RGB
         number_of_plates = _engine.read_plate_rgb(id_ocr, vx_image.Width, vx_image.Height, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
         Exit Select
 
-      Case VxImage.ImageType.IMT_JPEG
+      Case VxImage.ImageType.VX_JPEG
         number_of_plates = _engine.read_plate_jpeg(id_ocr, vx_image.GetImageBytes(), vx_image.GetTimeStamp(), vx_image.GetTimeStamp())
         Exit Select
 

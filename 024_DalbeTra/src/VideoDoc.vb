@@ -30,7 +30,7 @@ Public Class VideoDoc
     _res_y = 480
     ' VideoLoop divides by this value, so it must stay at least 1.
     _fps = 10
-    _stream_protocol = EnumStreamProtocol.StreamProtocolRtsp
+    _stream_protocol = EnumStreamProtocol.STREAM_RTSP
     _codec_channel = 1
     _enabled = enabled
     _description = "Video Description"

@@ -30,7 +30,7 @@ Public Class MainFormTests
         IO.File.WriteAllBytes(file, ConfigDoc.Serialize(config))
         Dim info As New ProcessStartInfo("mono", $"""{Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DalbeTra.exe")}"" ""{file}""") With {.UseShellExecute = False}
         info.EnvironmentVariables("XDG_CONFIG_HOME") = Program.Folder
-        Using started = Process.Start(info), form = Program.Start()
+        Using form = Program.Start(), started = Process.Start(info)
             Try
                 Assert.True(Ui.WaitFor(Function() Container().Resolve(Of IPostNotificationService)().FindByPlateReaderId(12)?.CameraId = config.ResultsPublish.CameraIdHttpXML, 60))
                 Assert.Contains("InstanceId:12", IO.File.ReadAllText(export))
@@ -53,7 +53,7 @@ Public Class MainFormTests
             Assert.Equal(11, IO.File.ReadAllBytes(file).Last()) ' the serializer's end record, with nothing after it
             config.InstanceID = 8
             Ui.Click(form, "ButtonSave_Click")
-            Assert.True(CBool(Ui.Call(other, "load_alpr_lite_file", file)))
+            Ui.Click(other, "ButtonLoad_Click")
             Dim opened = CType(Ui.Get(other, "_config"), ConfigDoc)
             Assert.True(config.Equals(opened))
             Assert.Equal({"Spain", "Uganda", "United States"}, opened.AlprCountries)

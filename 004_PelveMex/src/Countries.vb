@@ -244,7 +244,7 @@ Public Class Countries
     New StrCountryCode("Turkmenistan", "TM", "TKM"),
     New StrCountryCode("Turks and Caicos Islands", "TC", "TCA"),
     New StrCountryCode("Tuvalu", "TV", "TUV"),
-    New StrCountryCode("Ugandax", "UG", "UGA"),
+    New StrCountryCode("Uganda", "UG", "UGA"),
     New StrCountryCode("Ukraine", "UA", "UKR"),
     New StrCountryCode("United Arab Emirates", "AE", "ARE"),
     New StrCountryCode("United Kingdom", "GB", "GBR"),

@@ -56,7 +56,7 @@ namespace Pelrarix.Core.Configuration
         public string PostgresDBPassword { get { return GetValue("PostgresDBPassword", "helix6"); } }
         public string MainDBName { get { return GetValue("MainDBName", "Pelrarix"); } }
         public string Helix6DB { get { return GetValue("Helix6DB", ""); } }
-        public string Helix6BaseUrl { get { return GetValue("Helix6BaseUrl", ""); } }
+        public string Helix6BaseUrl { get { return GetValue("Helix6BaseUrl", "http://127.0.0.1:8080/helix6"); } }
         public string SQLServerDataSource { get { return GetValue("SQLServerDataSource", "localhost"); } }
         public bool SQLServerIntegratedSecurity { get { return bool.Parse(GetValue("SQLServerIntegratedSecurity", false)); } }
         public string SQLServerUserId { get { return GetValue("SQLServerUserId", ""); } }

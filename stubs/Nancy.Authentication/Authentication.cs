@@ -1,7 +1,12 @@
 // Stand-in for Nancy's Forms and Basic authentication packages (not served): the members 008 calls.
-// The interfaces are complete; the Forms cookie (writing it in LoginAndRedirect, clearing it in
-// LogoutAndRedirect, reading it back on each request) is not written yet and throws.
+// Forms: a cookie holding the user's identifier, written at login, emptied at logout and read back on each
+// request through the IUserMapper. Basic: the Authorization header's user name and password, checked by the
+// IUserValidator; a 401 answer carries the Basic challenge.
 using System;
+using System.Text;
+using Nancy.Bootstrapper;
+using Nancy.Cookies;
+using Nancy.Extensions;
 using Nancy.Security;
 
 namespace Nancy.Authentication.Basic
@@ -10,6 +15,45 @@ namespace Nancy.Authentication.Basic
     public interface IUserValidator
     {
         IUserIdentity Validate(string username, string password);
+    }
+
+    public class BasicAuthenticationConfiguration
+    {
+        public BasicAuthenticationConfiguration(IUserValidator userValidator, string realm)
+        {
+            UserValidator = userValidator;
+            Realm = realm;
+        }
+
+        public IUserValidator UserValidator { get; private set; }
+        public string Realm { get; private set; }
+    }
+
+    public static class BasicAuthentication
+    {
+        public static void Enable(IPipelines pipelines, BasicAuthenticationConfiguration configuration)
+        {
+            pipelines.BeforeRequest.AddItemToEndOfPipeline(context =>
+            {
+                var header = context.Request.Headers.Authorization;
+                if (context.CurrentUser == null && header.StartsWith("Basic ", StringComparison.OrdinalIgnoreCase))
+                {
+                    var credentials = Encoding.UTF8.GetString(Convert.FromBase64String(header.Substring(6).Trim())).Split(new[] { ':' }, 2);
+                    if (credentials.Length == 2)
+                    {
+                        context.CurrentUser = configuration.UserValidator.Validate(credentials[0], credentials[1]);
+                    }
+                }
+                return null;
+            });
+            pipelines.AfterRequest.AddItemToEndOfPipeline(context =>
+            {
+                if (context.Response.StatusCode == HttpStatusCode.Unauthorized)
+                {
+                    context.Response.Headers["WWW-Authenticate"] = "Basic realm=\"" + configuration.Realm + "\"";
+                }
+            });
+        }
     }
 }
 
@@ -21,16 +65,45 @@ namespace Nancy.Authentication.Forms
         IUserIdentity GetUserFromIdentifier(Guid identifier, NancyContext context);
     }
 
+    public class FormsAuthenticationConfiguration
+    {
+        public IUserMapper UserMapper { get; set; }
+    }
+
+    public static class FormsAuthentication
+    {
+        public const string CookieName = "_ncfa";
+
+        /// <summary>Each request's user is the one whose identifier its cookie holds (none for an empty identifier).</summary>
+        public static void Enable(IPipelines pipelines, FormsAuthenticationConfiguration configuration)
+        {
+            pipelines.BeforeRequest.AddItemToEndOfPipeline(context =>
+            {
+                string value;
+                Guid identifier;
+                if (context.Request.Cookies.TryGetValue(CookieName, out value) && Guid.TryParse(value, out identifier) && identifier != Guid.Empty)
+                {
+                    context.CurrentUser = configuration.UserMapper.GetUserFromIdentifier(identifier, context);
+                }
+                return null;
+            });
+        }
+    }
+
     public static class ModuleExtensions
     {
+        /// <summary>Redirects with the cookie holding the identifier (a session cookie when no expiry is given).</summary>
         public static Response LoginAndRedirect(this INancyModule module, Guid userIdentifier, DateTime? cookieExpiry = null, string fallbackRedirectUrl = "/")
         {
-            throw new NotImplementedException("Forms authentication cookie");
+            return module.Context.GetRedirect(fallbackRedirectUrl)
+                .WithCookie(new NancyCookie(FormsAuthentication.CookieName, userIdentifier.ToString(), true, false, cookieExpiry));
         }
 
+        /// <summary>Redirects with the cookie emptied and expired.</summary>
         public static Response LogoutAndRedirect(this INancyModule module, string redirectUrl)
         {
-            throw new NotImplementedException("Forms authentication cookie");
+            return module.Context.GetRedirect(redirectUrl)
+                .WithCookie(new NancyCookie(FormsAuthentication.CookieName, string.Empty, true, false, DateTime.UtcNow.AddDays(-1)));
         }
     }
 }

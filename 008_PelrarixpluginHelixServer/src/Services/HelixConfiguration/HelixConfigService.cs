@@ -482,10 +482,10 @@ namespace Pelrarix.plugin.HelixServer.Services.HelixConfiguration
                 defaults.TryGetValue(config.Key, out storedValue);
                 if (storedValue == null)
                 {
-                    // a reset of the API key is requested through its key
+                    // a reset of the API key is requested through its key set to true
                     if (config.Key.Equals("ResetApiKey", StringComparison.InvariantCultureIgnoreCase))
                     {
-                        ResetApiKey = true;
+                        ResetApiKey = Convert.ToBoolean(config.Value);
                     }
                     continue; // invalid configuration key (ignore)
                 }

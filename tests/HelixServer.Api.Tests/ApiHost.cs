@@ -1,0 +1,113 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Http;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+using Pelrarix.Common.Composition;
+using Pelrarix.Common.EnvironmentInfo;
+using Pelrarix.Core.Configuration;
+using Pelrarix.Core.LifeCycle;
+using Pelrarix.Core.Messaging.Events;
+using Pelrarix.Core.PlateReaders;
+using Pelrarix.Framework.Tests;
+using Pelrarix.Host;
+using Pelrarix.plugin.HelixServer.SignalR;
+using Xunit;
+
+namespace HelixServer.Api.Tests
+{
+    /// <summary>
+    /// The framework started in this process as the host example starts it, with the HelixServer plug-in beside the
+    /// tests, on databases of its own and its API on a free loopback port; two plate readers in the core database.
+    /// </summary>
+    public class ApiHost : IDisposable
+    {
+        public const string CoreDb = "pelrarix_h2_core";
+        public const string HelixDb = "pelrarix_h2_helix6";
+
+        private readonly string _data = TestDb.TempFolder();
+
+        public ApiHost()
+        {
+            TestDb.Drop(CoreDb);
+            TestDb.Drop(HelixDb);
+            var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
+            var config = new ConfigFileProvider(new AppFolderInfo(ctx));
+            config.SetValue("MainDBName", CoreDb);
+            config.SetValue("PostgresDBName", HelixDb);
+            BaseUrl = "http://127.0.0.1:" + FreePort() + "/helix6";
+            config.SetValue("Helix6BaseUrl", BaseUrl);
+            Bootstrap.Start(ctx, null, c => Container = c, c =>
+            {
+                NoBroadcast.RegisterUnlessImplemented(c);
+                c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader", EnvironmentImagesNumber = 1 });
+                c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
+            });
+            var watch = Stopwatch.StartNew();
+            while ((AdminApiKey = TestDb.Scalar(HelixDb, "SELECT MIN(\"ApiKey\") FROM \"Users\"") as string) == null && watch.Elapsed < TimeSpan.FromSeconds(60))
+            {
+                Thread.Sleep(100);
+            }
+        }
+
+        public IContainer Container { get; private set; }
+        public string BaseUrl { get; }
+        public string AdminApiKey { get; }
+        public string DataFolder => _data;
+
+        public static int FreePort()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            var port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            return port;
+        }
+
+        /// <summary>A client of the API (no redirect followed), with the API key header when one is given.</summary>
+        public HttpClient Client(string apiKey = null, HttpClientHandler handler = null)
+        {
+            var client = new HttpClient(handler ?? new HttpClientHandler { AllowAutoRedirect = false }) { BaseAddress = new Uri(BaseUrl + "/") };
+            if (apiKey != null) client.DefaultRequestHeaders.Add("X-Api-Key", apiKey);
+            return client;
+        }
+
+        public HttpClient Admin() => Client(AdminApiKey);
+
+        public void Dispose()
+        {
+            Container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
+            Directory.Delete(_data, true);
+        }
+    }
+
+    public static class Http
+    {
+        public static StringContent Body(object resource) => new StringContent(JsonConvert.SerializeObject(resource), Encoding.UTF8, "application/json");
+
+        /// <summary>Sends and checks the status; the JSON answer (null when empty).</summary>
+        public static async Task<JToken> Send(this HttpClient client, HttpMethod method, string path, object resource = null, HttpStatusCode expected = HttpStatusCode.OK)
+        {
+            var request = new HttpRequestMessage(method, path) { Content = resource == null ? null : Body(resource) };
+            using (var response = await client.SendAsync(request).ConfigureAwait(false))
+            {
+                var text = await response.Content.ReadAsStringAsync().ConfigureAwait(false);
+                Assert.True(expected == response.StatusCode, $"{method} {path}: {(int)response.StatusCode} {text}");
+                return text.Length == 0 ? null : JToken.Parse(text);
+            }
+        }
+
+        public static Task<JToken> Get(this HttpClient client, string path, HttpStatusCode expected = HttpStatusCode.OK) => client.Send(HttpMethod.Get, path, null, expected);
+    }
+
+    [CollectionDefinition("Api")]
+    public class ApiCollection : ICollectionFixture<ApiHost>
+    {
+    }
+}

@@ -24,7 +24,8 @@ namespace HelixServer.Api.Tests
 {
     /// <summary>
     /// The framework started in this process as the host example starts it, with the HelixServer plug-in beside the
-    /// tests, on databases of its own and its API on a free loopback port; two plate readers in the core database.
+    /// tests, on databases of its own and its API on a free loopback port; two plate readers in the core database
+    /// (so the API's first start seeds cameras 1 and 3 as their readers and 2 as the first one's environment).
     /// </summary>
     public class ApiHost : IDisposable
     {
@@ -50,10 +51,11 @@ namespace HelixServer.Api.Tests
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
             });
             var watch = Stopwatch.StartNew();
-            while ((AdminApiKey = TestDb.Scalar(HelixDb, "SELECT MIN(\"ApiKey\") FROM \"Users\"") as string) == null && watch.Elapsed < TimeSpan.FromSeconds(60))
+            while (!3L.Equals(TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Cameras\"")) && watch.Elapsed < TimeSpan.FromSeconds(60))
             {
                 Thread.Sleep(100);
             }
+            AdminApiKey = (string)TestDb.Scalar(HelixDb, "SELECT \"ApiKey\" FROM \"Users\" WHERE \"Id\" = 1");
         }
 
         public IContainer Container { get; private set; }
@@ -83,7 +85,14 @@ namespace HelixServer.Api.Tests
         public void Dispose()
         {
             Container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
-            Directory.Delete(_data, true);
+            try
+            {
+                Directory.Delete(_data, true);
+            }
+            catch (IOException)
+            {
+                // the logs of the handlers still stopping
+            }
         }
     }
 

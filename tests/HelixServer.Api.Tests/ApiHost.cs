@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Sockets;
@@ -110,6 +111,13 @@ namespace HelixServer.Api.Tests
                 Assert.True(expected == response.StatusCode, $"{method} {path}: {(int)response.StatusCode} {text}");
                 return text.Length == 0 ? null : JToken.Parse(text);
             }
+        }
+
+        /// <summary>The query of the API's filters: the JSON list of their keys and the one of their values, each in JSON.</summary>
+        public static string Filter(params (string Key, object Value)[] filters)
+        {
+            return "filterKey=" + Uri.EscapeDataString(JsonConvert.SerializeObject(filters.Select(f => f.Key)))
+                + "&filterValue=" + Uri.EscapeDataString(JsonConvert.SerializeObject(filters.Select(f => JsonConvert.SerializeObject(f.Value))));
         }
 
         public static Task<JToken> Get(this HttpClient client, string path, HttpStatusCode expected = HttpStatusCode.OK) => client.Send(HttpMethod.Get, path, null, expected);

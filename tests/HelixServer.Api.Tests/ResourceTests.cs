@@ -109,9 +109,9 @@ namespace HelixServer.Api.Tests
                     Assert.Equal(JToken.FromObject(row.NewValue), (await admin.Get(path + "/" + id))[row.Property]);
                 }
 
-                var filtered = await admin.Get("api/listitem?page=1&pageSize=10&filterKey=" + Uri.EscapeDataString("[\"plate\"]") + "&filterValue=" + Uri.EscapeDataString("[\"\\\"AB*\\\"\"]"));
+                var filtered = await admin.Get("api/listitem?page=1&pageSize=10&" + Http.Filter(("plate", "AB*")));
                 Assert.Equal(ids["listitem"], (int)filtered["records"].Single()["id"]);
-                filtered = await admin.Get("api/authorization?page=1&pageSize=10&filterKey=" + Uri.EscapeDataString("[\"plate\"]") + "&filterValue=" + Uri.EscapeDataString("[\"\\\"XY\\\"\"]"));
+                filtered = await admin.Get("api/authorization?page=1&pageSize=10&" + Http.Filter(("plate", "XY")));
                 Assert.Empty(filtered["records"]);
 
                 var userKey = (string)(await admin.Get("api/user/" + ids["user"]))["apiKey"];

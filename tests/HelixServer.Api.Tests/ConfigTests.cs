@@ -1,0 +1,115 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Http;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace HelixServer.Api.Tests
+{
+    [Collection("Api")]
+    public class ConfigTests
+    {
+        private readonly ApiHost _host;
+
+        public ConfigTests(ApiHost host)
+        {
+            _host = host;
+        }
+
+        [Fact]
+        public async Task Server_settings_are_read_and_saved_as_one_resource_and_an_API_key_reset_only_when_asked()
+        {
+            using (var admin = _host.Admin())
+            {
+                var config = (JObject)await admin.Get("api/serverconfig");
+                Assert.Equal(1, (int)config["id"]);
+                var key = (string)config["serverApiKey"];
+
+                config["maximumLoginTries"] = 11;
+                await admin.Send(HttpMethod.Put, "api/serverconfig", config, HttpStatusCode.BadRequest);
+                config["maximumLoginTries"] = 3;
+                config["auditDaysLimit"] = 30;
+                await admin.Send(HttpMethod.Put, "api/serverconfig/1", config, HttpStatusCode.Accepted);
+                config = (JObject)await admin.Get("api/serverconfig/1");
+                Assert.Equal(30, (int)config["auditDaysLimit"]);
+                Assert.Equal(key, (string)config["serverApiKey"]);
+
+                config["resetApiKey"] = true;
+                await admin.Send(HttpMethod.Put, "api/serverconfig", config, HttpStatusCode.Accepted);
+                var watch = Stopwatch.StartNew();
+                while (key == (string)(await admin.Get("api/serverconfig"))["serverApiKey"] && watch.Elapsed < TimeSpan.FromSeconds(10))
+                {
+                    await Task.Delay(50);
+                }
+                Assert.NotEqual(key, (string)(await admin.Get("api/serverconfig"))["serverApiKey"]);
+
+                await admin.Send(HttpMethod.Put, "api/platemanagerconfig", new { id = 1, imagePath = "/no/such/folder" }, HttpStatusCode.BadRequest);
+            }
+        }
+
+        [Fact]
+        public async Task SMTP_test_mail_goes_to_the_configured_server()
+        {
+            using (var sink = new SmtpSink())
+            using (var admin = _host.Admin())
+            {
+                await admin.Send(HttpMethod.Put, "api/smtpconfig",
+                    new { id = 1, smtpHost = "127.0.0.1", smtpPort = sink.Port, smtpUsername = "helix@example.com", smtpPassword = "pw", smtpTimeout = 10 }, HttpStatusCode.Accepted);
+                Assert.Equal("", (string)(await admin.Get("api/smtpconfig"))["smtpPassword"]);
+                await admin.Send(HttpMethod.Put, "api/smtptest", new { id = 1, smtpTestEmail = "not an address" }, HttpStatusCode.BadRequest);
+
+                await admin.Send(HttpMethod.Put, "api/smtptest", new { id = 1, smtpTestEmail = "ops@example.com" }, HttpStatusCode.Accepted);
+
+                Assert.True(sink.Message.Wait(TimeSpan.FromSeconds(10)));
+                Assert.Contains("Subject: [Helix6] SMTP test", sink.Message.Result);
+                Assert.Contains("ops@example.com", sink.Message.Result);
+            }
+        }
+
+        /// <summary>An SMTP server on loopback that takes one mail and keeps its data.</summary>
+        private sealed class SmtpSink : IDisposable
+        {
+            private readonly TcpListener _listener = new TcpListener(IPAddress.Loopback, 0);
+
+            public SmtpSink()
+            {
+                _listener.Start();
+                Message = Task.Run(Receive);
+            }
+
+            public int Port => ((IPEndPoint)_listener.LocalEndpoint).Port;
+            public Task<string> Message { get; }
+
+            private async Task<string> Receive()
+            {
+                using (var client = await _listener.AcceptTcpClientAsync())
+                using (var reader = new StreamReader(client.GetStream(), Encoding.ASCII))
+                using (var writer = new StreamWriter(client.GetStream(), Encoding.ASCII) { AutoFlush = true, NewLine = "\r\n" })
+                {
+                    var data = new StringBuilder();
+                    writer.WriteLine("220 sink");
+                    string line;
+                    while ((line = reader.ReadLine()) != null && !line.StartsWith("QUIT"))
+                    {
+                        if (line.StartsWith("DATA"))
+                        {
+                            writer.WriteLine("354 go on");
+                            while ((line = reader.ReadLine()) != null && line != ".") data.AppendLine(line);
+                        }
+                        writer.WriteLine("250 ok");
+                    }
+                    writer.WriteLine("221 bye");
+                    return data.ToString();
+                }
+            }
+
+            public void Dispose() => _listener.Stop();
+        }
+    }
+}

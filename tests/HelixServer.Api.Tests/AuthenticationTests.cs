@@ -72,6 +72,16 @@ namespace HelixServer.Api.Tests
         }
 
         [Fact]
+        public async Task SignalR_connection_is_served_under_the_API_base()
+        {
+            using (var client = _host.Client())
+            {
+                var negotiate = await client.Get("signalr/negotiate?clientProtocol=1.5");
+                Assert.Equal("/helix6/signalr", (string)negotiate["Url"]);
+            }
+        }
+
+        [Fact]
         public async Task Wrong_passwords_up_to_the_maximum_lock_the_user_out()
         {
             using (var admin = _host.Admin())

@@ -1,6 +1,8 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using Pelrarix.Common.Composition;
 using Pelrarix.Common.EnvironmentInfo;
@@ -17,7 +19,7 @@ namespace HelixServer.Tests
 {
     /// <summary>
     /// The framework started in this process as the host example starts it, with the HelixServer plug-in beside the
-    /// tests, on databases of its own; two plate readers in the core database; then the API's start announced.
+    /// tests, on databases of its own and its API on a free loopback port; two plate readers in the core database.
     /// </summary>
     public class HelixHost : IDisposable
     {
@@ -34,12 +36,16 @@ namespace HelixServer.Tests
             var config = new ConfigFileProvider(new AppFolderInfo(ctx));
             config.SetValue("MainDBName", CoreDb);
             config.SetValue("PostgresDBName", HelixDb);
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            config.SetValue("Helix6BaseUrl", "http://127.0.0.1:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/helix6");
+            probe.Stop();
             Bootstrap.Start(ctx, null, c => Container = c, c =>
             {
+                HelixServer.Api.Tests.NoBroadcast.RegisterUnlessImplemented(c);
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader", EnvironmentImagesNumber = 1 });
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
             });
-            Container.Resolve<IEventAggregator>().PublishEvent(new APIStartedEvent());
             WaitFor("1/3/2/3", "SELECT (SELECT COUNT(*) FROM \"Users\")||'/'||(SELECT COUNT(*) FROM \"TimeFrames\")||'/'||(SELECT COUNT(*) FROM \"AuthExpressions\")||'/'||(SELECT COUNT(*) FROM \"Cameras\")");
         }
 

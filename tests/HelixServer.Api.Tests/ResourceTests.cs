@@ -103,6 +103,7 @@ namespace HelixServer.Api.Tests
                         Assert.Equal(1, (int)list["pageSize"]);
                     }
 
+                    await admin.Get(path + "/99999", HttpStatusCode.NotFound);
                     var resource = (JObject)await admin.Get(path + "/" + id);
                     resource[row.Property] = JToken.FromObject(row.NewValue);
                     await admin.Send(HttpMethod.Put, path + "/" + id, resource, HttpStatusCode.Accepted);

@@ -1,11 +1,14 @@
 using System;
 using System.Diagnostics;
+using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Text;
 using System.Threading.Tasks;
 using Newtonsoft.Json.Linq;
+using Pelrarix.Core.Messaging.Commands;
+using Pelrarix.plugin.HelixServer.Jobs.Commands;
 using Xunit;
 
 namespace HelixServer.Api.Tests
@@ -63,6 +66,28 @@ namespace HelixServer.Api.Tests
                 Assert.Equal("Plate;ActiveFrom;ActiveUntil;ZoneSchedules;ZoneIds;Description;Comments;Id", lines[0]);
                 Assert.StartsWith("AU0001;2020-01-01T00:00:00", lines.Single(l => l.StartsWith("AU")));
             }
+        }
+
+        [Fact]
+        public async Task Housekeeping_deletes_the_export_files_older_than_an_hour()
+        {
+            var folder = Path.Combine(_host.DataFolder, "Temp");
+            Directory.CreateDirectory(folder);
+            var old = Path.Combine(folder, "old.csv");
+            var recent = Path.Combine(folder, "recent.csv");
+            File.WriteAllText(old, "");
+            File.WriteAllText(recent, "");
+            File.SetLastWriteTimeUtc(old, DateTime.UtcNow.AddMinutes(-61));
+
+            _host.Container.Resolve<ICommandQueueManager>().Push(new DeleteExportTempsCommand());
+
+            var watch = Stopwatch.StartNew();
+            while (File.Exists(old) && watch.Elapsed < TimeSpan.FromSeconds(10))
+            {
+                await Task.Delay(50);
+            }
+            Assert.False(File.Exists(old));
+            Assert.True(File.Exists(recent));
         }
 
         [Fact]

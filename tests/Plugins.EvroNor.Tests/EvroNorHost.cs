@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using CPPCli;
 using Pelrarix.Common.Composition;
@@ -13,7 +15,6 @@ using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Core.PlateReaders;
 using Pelrarix.Framework.Tests;
 using Pelrarix.Host;
-using Pelrarix.plugin.HelixServer.Events;
 using Xunit;
 
 namespace Plugins.EvroNor.Tests
@@ -21,7 +22,8 @@ namespace Plugins.EvroNor.Tests
     /// <summary>
     /// The framework started as the host example starts it, with 008 and 015 beside the tests, on databases of its own:
     /// the VMS stand-in's file (user admin/secret, cameras "Gate A" and "Exit B"), the EvroNor row (all flags set) and
-    /// three devices for plate readers 1-3 written before the plug-ins start; then the API's start announced.
+    /// three devices for plate readers 1-3 written before the plug-ins start (and, while 008 has none, a broadcaster that
+    /// sends nothing); the API on a free loopback port.
     /// </summary>
     public class EvroNorHost : IDisposable
     {
@@ -42,19 +44,26 @@ namespace Plugins.EvroNor.Tests
             var config = new ConfigFileProvider(new AppFolderInfo(ctx));
             config.SetValue("MainDBName", CoreDb);
             config.SetValue("PostgresDBName", HelixDb);
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            BaseUrl = "http://127.0.0.1:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/helix6/";
+            probe.Stop();
+            config.SetValue("Helix6BaseUrl", BaseUrl);
             Bootstrap.Start(ctx, null, c => Container = c, c =>
             {
+                HelixServer.Api.Tests.NoBroadcast.RegisterUnlessImplemented(c);
                 for (var i = 0; i < 3; i++) c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
                 Sql("INSERT INTO \"EvroNor\" (\"CoreIP\", \"Username\", \"Password\") VALUES ('127.0.0.1', 'admin', 'secret')");
                 Sql("INSERT INTO \"EvroNorDevices\" (\"PlateReaderId\", \"EvroNorId\", \"FriendlyName\") VALUES (1, NULL, 'gate a'), (2, 'ds-2', 'Old name'), (3, NULL, 'Nowhere')");
             });
-            Container.Resolve<IEventAggregator>().PublishEvent(new APIStartedEvent());
             WaitFor(() => Equals(3L, TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Cameras\" WHERE \"Type\" = 0")));
         }
 
         public IContainer Container { get; private set; }
 
         public Core Vms { get; private set; }
+
+        public string BaseUrl { get; private set; }
 
         public static object Sql(string sql)
         {
@@ -81,7 +90,14 @@ namespace Plugins.EvroNor.Tests
         public void Dispose()
         {
             Container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
-            Directory.Delete(_data, true);
+            try
+            {
+                Directory.Delete(_data, true);
+            }
+            catch (IOException)
+            {
+                // the logs of the handlers still stopping
+            }
         }
     }
 

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Net.Http;
 using System.Threading.Tasks;
 using Pelrarix.Core.LifeCycle;
 using Pelrarix.Core.Messaging.Events;
@@ -10,6 +11,7 @@ using Pelrarix.plugin.EvroNor;
 using Pelrarix.plugin.HelixServer.Events;
 using Pelrarix.plugin.HelixServer.Services.Cameras;
 using Pelrarix.plugin.HelixServer.Services.Plates;
+using Newtonsoft.Json.Linq;
 using SyriRen;
 using Xunit;
 using PlateAuthorizedEvent = Pelrarix.Core.PlateReaders.Events.PlateAuthorizedEvent;
@@ -76,6 +78,20 @@ namespace Plugins.EvroNor.Tests
             var readEvent = _host.Events("E1READ").Single(e => e.SituationType.EndsWith("lprDetected"));
             Assert.Equal(new DateTime(read.TimeStamp * TimeSpan.TicksPerMillisecond, DateTimeKind.Local).ToUniversalTime(), readEvent.Time);
             Assert.Superset(new HashSet<string> { "PlateCountry=ES", "Left=20", "Top=10", "Right=120", "Buttom=40" }, new HashSet<string>(readEvent.Properties.Select(p => p.Key + "=" + p.Value)));
+        }
+
+        [Fact]
+        public async Task The_API_lists_the_devices_with_their_Helix_reader_camera()
+        {
+            var apiKey = (string)TestDb.Scalar(EvroNorHost.HelixDb, "SELECT \"ApiKey\" FROM \"Users\" WHERE \"Id\" = 1");
+            using (var client = new HttpClient { BaseAddress = new Uri(_host.BaseUrl) })
+            {
+                client.DefaultRequestHeaders.Add("X-Api-Key", apiKey);
+                var devices = JArray.Parse(await client.GetStringAsync("api/vxcamera"));
+                var cameras = _host.Container.Resolve<ICameraService>().All().Where(c => c.Type == CameraType.Reader).ToDictionary(c => c.PlateReaderId, c => c.Id);
+                Assert.Equal(new[] { "1/ds-1/gate a/" + cameras[1], "2/ds-2/Exit B/" + cameras[2], "3//Nowhere/" + cameras[3] },
+                    devices.Select(d => d["plateReaderId"] + "/" + d["evroNorId"] + "/" + d["friendlyName"] + "/" + d["helix6Id"]).OrderBy(d => d));
+            }
         }
 
         [Fact]

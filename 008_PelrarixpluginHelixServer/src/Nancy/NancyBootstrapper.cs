@@ -22,6 +22,7 @@ namespace Pelrarix.plugin.HelixServer.Nancy
         public NancyBootstrapper(IContainer container)
         {
             _container = container;
+            AppDomainAssemblyTypeScanner.AddAssembliesToScan(a => a.GetName().Name.StartsWith("Pelrarix.plugin."));
         }
 
         protected override void ConfigureApplicationContainer(TinyIoCContainer container)

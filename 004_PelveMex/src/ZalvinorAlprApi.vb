@@ -448,7 +448,12 @@ Public Class ZalvinorAlprApi
 
 		Dim gg As RunnerProcess = assert_get_runner(vaxalpr_id)
 		If gg IsNot Nothing Then
-			Return _clientSynchro.GetVideoFrame(gg, time_stamp, alpr_camera)
+			Try
+				Return _clientSynchro.GetVideoFrame(gg, time_stamp, alpr_camera)
+			Catch ex As Exception
+				' A runner that is starting or ending does not answer.
+				AddLog(tLogLevel.LOG_EXCEPTION, $"Exception caught: {ex.Message}")
+			End Try
 		End If
 
 		Return Nothing	' Never throw exceptions

@@ -10,7 +10,7 @@ Module AppGlobals
     Public Const MAX_NUM_PLATES_RECORDS As Integer = 100
 
     ' The application declares and instantiates the ALPR engine
-    Public _alpr As PelveMex.IVaxAlprApi = PelveMex.VaxAlprApi.GetIVaxAlprMng
+    Public _alpr As PelveMex.IZalvinorAlprApi = PelveMex.ZalvinorAlprApi.GetIZalvinorAlprMng
     Public _viewLayout As ViewLayout.EnumViewLayout ' CONST APP COLORS: DARK AND BRIGHT
     Public _selected_alpr_id As Integer = -1
     Public _prev_selected_alpr_id As Integer = -1
@@ -89,7 +89,7 @@ Module AppGlobals
     End Function
 
     Public Function GetVaxALPRDir() As String
-        Dim alpr_dir As String = Environment.GetEnvironmentVariable("VaxALPR_DIR")
+        Dim alpr_dir As String = Environment.GetEnvironmentVariable("VAXALPR_DIR")
 
         ' For strings, "= Nothing" is also true for "", so an unset or empty variable falls back
         ' to the working directory.

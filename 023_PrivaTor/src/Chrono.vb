@@ -3,9 +3,9 @@ Class Chrono
     Private _startTime As Long = 0
     Private _chronoFrequency As Long = 0
 
-    Public Declare Function QueryPerformanceCounter Lib "Kernel32" (ByRef lpPerformanceCount As Long) As Short
+    Public Declare Function QueryPerformanceCounter Lib "kernel32" (ByRef lpPerformanceCount As Long) As Short
 
-    Public Declare Function QueryPerformanceFrequency Lib "Kernel32" (ByRef lpFrequency As Long) As Short
+    Public Declare Function QueryPerformanceFrequency Lib "kernel32" (ByRef lpFrequency As Long) As Short
 
     Public Sub New()
 

@@ -316,10 +316,10 @@ Public Class DisplayTechnicalView
 
             Dim vehicle_direction As String = "Unknown"
             Select Case alpr_plate.VehicleDirection
-                Case TypeVehicleDirection.VEHICLE_CLOSER
+                Case TypeVehicleDirection.GETTING_CLOSER
                     vehicle_direction = "Closer"
 
-                Case TypeVehicleDirection.VEHICLE_FARTHER
+                Case TypeVehicleDirection.GETTING_FARTHER
                     vehicle_direction = "Farther"
             End Select
             _view.LabelResVehicleDirection.Text = vehicle_direction

@@ -56,8 +56,8 @@ Public Class FormConfig
         objOpenFileDialog.FilterIndex = 1
         objOpenFileDialog.RestoreDirectory = True
         objOpenFileDialog.Multiselect = True
-        Dim initialDir As String = Environment.GetEnvironmentVariable("VaxALPR_DIR") & "\" & "cfg"
-        If Not initialDir = Nothing Then objOpenFileDialog.InitialDirectory = initialDir
+        Dim initialDir As String = Environment.GetEnvironmentVariable("VAXALPR_DIR")
+        If Not initialDir = Nothing Then objOpenFileDialog.InitialDirectory = initialDir & "\" & "cfg"
         If objOpenFileDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             For Each strFile In objOpenFileDialog.FileNames
                 ' Only file names are compared, so two files with the same name in different
@@ -266,7 +266,8 @@ Public Class FormConfig
 
 
     Private Sub ButtonLite_Click(sender As Object, e As EventArgs) Handles ButtonLite.Click
-        Dim strTargetApp As String = AppGlobals.GetVaxALPRDir & "\" & "DalbeTra.exe"
+        ' Combined for the platform: Mono looks for a program's libraries beside the path it is started by.
+        Dim strTargetApp As String = Path.Combine(AppGlobals.GetVaxALPRDir, "DalbeTra.exe")
         ' Replace is case-sensitive and changes every ".txt" in the path. For example,
         ' C:\cfg\cam1.txt becomes C:\cfg\cam1.alpr.
         Dim strComNotifierCfgFile As String = _alprFiles(LBConfigurationFiles.SelectedIndex).Replace(".txt", ".alpr")

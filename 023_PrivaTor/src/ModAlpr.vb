@@ -48,7 +48,7 @@ Friend Module ModAlpr
     End Sub
 
     Public Function StartRunner(config_file As String, hidden_mode As Boolean, ByRef error_code As Integer, video_reconnect As Boolean) As Integer
-        Return AppGlobals._alpr.StartVaxAlpr(config_file, hidden_mode, error_code, video_reconnect)
+        Return AppGlobals._alpr.StartZalvinorAlpr(config_file, hidden_mode, error_code, video_reconnect)
     End Function
 
     Public Function GetVideoFrame(alpr_id As Integer, b_alpr_frame As Boolean) As BeldeNix.VxImage

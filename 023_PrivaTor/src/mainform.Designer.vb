@@ -1150,7 +1150,9 @@ Partial Class MainForm
         '
         'ImagesListVideoStatus
         '
-        Me.ImagesListVideoStatus.ImageStream = CType(resources.GetObject("ImagesListVideoStatus.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImagesListVideoStatus.Images.Add(CType(resources.GetObject("led_reconnecting"), System.Drawing.Image))
+        Me.ImagesListVideoStatus.Images.Add(CType(resources.GetObject("led_ok"), System.Drawing.Image))
+        Me.ImagesListVideoStatus.Images.Add(CType(resources.GetObject("led_failed"), System.Drawing.Image))
         Me.ImagesListVideoStatus.TransparentColor = System.Drawing.Color.Transparent
         Me.ImagesListVideoStatus.Images.SetKeyName(0, "led_reconnecting.png")
         Me.ImagesListVideoStatus.Images.SetKeyName(1, "led_ok.png")

@@ -66,14 +66,13 @@ Public Class MainForm
                     ' parse xml string
 
                     Dim doc As XDocument = XDocument.Parse(licenseInfo)
-                    ' First() throws when no feature carries a trial licence; the empty Catch
-                    ' below then leaves _trial and _trialDays at their previous values.
+                    ' Nothing when no feature carries a trial licence: the licence is not a trial.
                     Dim features As XElement = (From license As XElement In doc.Descendants("hasp_info").
                         Descendants("feature")
                                                 Where license.Element("license").Value.Equals("trial", StringComparison.InvariantCultureIgnoreCase)).
-                        First()
+                        FirstOrDefault()
 
-                    If features.Element("license").Value.Equals("trial", StringComparison.InvariantCultureIgnoreCase) Then
+                    If features?.Element("license").Value.Equals("trial", StringComparison.InvariantCultureIgnoreCase) Then
                         'Trial license expired date
                         Dim time_start As Integer = Integer.Parse(features.Element("time_start").Value)
                         Dim total_time As Integer = Integer.Parse(features.Element("total_time").Value)
@@ -129,8 +128,8 @@ Public Class MainForm
     End Sub
 
     Private Sub BeforePluginLoaded(obj As IContainer)
-        ' Registered before plug-ins load so they can resolve IVaxAlprApi from the container.
-        obj.Register(Of IVaxAlprApi)(AppGlobals._alpr)
+        ' Registered before plug-ins load so they can resolve IZalvinorAlprApi from the container.
+        obj.Register(Of IZalvinorAlprApi)(AppGlobals._alpr)
     End Sub
 
     Private Sub OnFrameworkStart(obj As IContainer)
@@ -263,12 +262,16 @@ Public Class MainForm
             ' Integer division spreads the 90 points left after the first 10 over the files; with
             ' 7 files each step is 12, so the bar reaches 94 and the final UpdateBanner(100)
             ' completes it.
-            Dim perc As Integer = ((100 - percValue) \ numAlprFiles)
+            Dim perc As Integer = ((100 - percValue) \ Math.Max(numAlprFiles, 1))
+            Dim allStarted As Boolean = True
 
 
             For i As Integer = 0 To (numAlprFiles - 1)
                 _displayTechnicalView.DisplayMsgStatus("Initializing OCR Runner from file " & Path.GetFileName(AppGlobals._config.Item(i)), False)
-                StartRunner(AppGlobals._config.Item(i), AppGlobals._config.HiddenMode, res, AppGlobals._config.ReconnectVideo)
+                If StartRunner(AppGlobals._config.Item(i), AppGlobals._config.HiddenMode, res, AppGlobals._config.ReconnectVideo) = -1 Then
+                    _displayTechnicalView.DisplayMsgStatus(String.Format("Cannot start OCR Runner from file {0}. Error: {1}", Path.GetFileName(AppGlobals._config.Item(i)), CType(res, tStartError)), True)
+                    allStarted = False
+                End If
                 Dim configFile As String = AppGlobals._config.Item(i)
                 Dim AlprId As Integer = GetAlprId(configFile)
                 Dim AlprDescription As String = GetAlprDescription(configFile)
@@ -278,7 +281,7 @@ Public Class MainForm
                 UpdateBanner(Math.Min(percValue + ((i + 1) * perc), 100))
             Next
 
-            _displayTechnicalView.DisplayMsgStatus("All ALPR camera processes are running", False)
+            If allStarted Then _displayTechnicalView.DisplayMsgStatus("All ALPR camera processes are running", False)
             _timerVideoDisplay.Start()
             _displayTechnicalView.select_listview_item(0)
             UpdateBanner(100)

@@ -12,6 +12,9 @@ Friend Module Program
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "DalbeTra.Tests")
 
     Sub New()
+        ' Mono's file dialog spins forever on a LastFolder of an earlier run that no longer exists.
+        Dim dialogConfig = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config")
+        If File.Exists(dialogConfig) Then File.Delete(dialogConfig)
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
         Dim config As New ConfigFileProvider(New AppFolderInfo(New StartupContext("data=" & Path.Combine(Folder, "Pelrarix"))))

@@ -80,7 +80,8 @@ int vtGetMaxSizeImageQueue(void)
     return size;
 }
 
-/* Copies out the frame nearest to ts, at most max_delta away (0: the same time stamp): 1 when found, else 0. */
+/* Copies out the frame nearest to ts, at most max_delta away (0: the same time stamp), or for ts 0 the newest
+ * frame (a live view asks for it so): 1 when found, else 0. */
 int vtFindQueueItem(int64_t ts, int64_t max_delta, int64_t *dst_ts, int *w, int *h, int *len, int *img_type,
                     uint8_t *dst, int q_id)
 {
@@ -92,7 +93,7 @@ int vtFindQueueItem(int64_t ts, int64_t max_delta, int64_t *dst_ts, int *w, int 
         int64_t best_delta = 0;
         for (int i = 0; i < q->count; i++) {
             int64_t delta = llabs(q->items[i].ts - ts);
-            if (delta <= max_delta && (!best || delta < best_delta)) {
+            if (ts == 0 ? !best || q->items[i].ts > best->ts : delta <= max_delta && (!best || delta < best_delta)) {
                 best = &q->items[i];
                 best_delta = delta;
             }

@@ -1,0 +1,19 @@
+Namespace My
+
+    ' The Windows Forms application framework's start: MainForm is the startup form, and the program ends
+    ' when it closes.
+    Partial Friend Class MyApplication
+
+        Public Sub New()
+            MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.ShutdownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.PrivaTor.MainForm
+        End Sub
+    End Class
+
+End Namespace

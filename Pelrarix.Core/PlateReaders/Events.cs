@@ -21,8 +21,8 @@ namespace Pelrarix.Core.PlateReaders.Events
 
         public AlprPlate Plate { get; private set; }
         public int PlateReaderId { get; private set; }
-        public double Latitude { get; private set; }
-        public double Longitude { get; private set; }
+        public double? Latitude { get; private set; }
+        public double? Longitude { get; private set; }
     }
 
     /// <summary>A plate read that is authorized to pass.</summary>

@@ -475,10 +475,11 @@ namespace Pelrarix.plugin.HelixServer.Managers
         /// <returns></returns>
         private int GetMaximum()
         {
+            // Basic (default)
             int maxPlates = 100000;
 
-            // Basic (default)
-            if (_licenseChecker.CheckFeature((int)HelixFeatures.Basic))
+            // Standard
+            if (_licenseChecker.CheckFeature((int)HelixFeatures.Standard))
             {
                 maxPlates = 1000000;
             }

@@ -1,23 +1,35 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Threading;
 using System.Threading.Tasks;
 using NLog;
 using Pelrarix.Common.Cache;
 using Pelrarix.Core.Datastore;
+using Pelrarix.Core.Messaging.Commands;
+using Pelrarix.plugin.HelixServer.Jobs.Commands;
+using Pelrarix.plugin.HelixServer.Services.HelixConfiguration;
 
 namespace Pelrarix.plugin.HelixServer.Services.Aforos
 {
-    /// <summary>The counting areas, kept in a cache; their live count never goes below zero.</summary>
-    public class AforoService : IAforoService
+    /// <summary>
+    /// The counting areas, kept in a cache; their live count never goes below zero and each count stored is kept in
+    /// their history for AforoDaysLimit days.
+    /// </summary>
+    public class AforoService : IAforoService, IExecute<DeleteOldAforoHistoryCommand>
     {
         private readonly IAforoRepository _repo;
+        private readonly IAforoHistoryRepository _historyRepo;
+        private readonly IHelixConfigService _helixConfigService;
         private readonly ICached<Aforo> _internalCache;
         private readonly Logger _logger;
         private readonly object _countLock = new object();
 
-        public AforoService(IAforoRepository repo, ICacheManager cacheManager, Logger logger)
+        public AforoService(IAforoRepository repo, IAforoHistoryRepository historyRepo, IHelixConfigService helixConfigService, ICacheManager cacheManager, Logger logger)
         {
             _repo = repo;
+            _historyRepo = historyRepo;
+            _helixConfigService = helixConfigService;
             _internalCache = cacheManager.GetCache<Aforo>(GetType());
             _repo.AllAsync().GetAwaiter().GetResult().ForEach(a => _internalCache.Set(a.Id.ToString(), a));
             _logger = logger;
@@ -65,6 +77,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Aforos
         {
             var a = await _repo.UpdateAsync(model).ConfigureAwait(false);
             _internalCache.Set(a.Id.ToString(), a);
+            await AddHistoryAsync(a).ConfigureAwait(false);
             return a;
         }
 
@@ -75,8 +88,21 @@ namespace Pelrarix.plugin.HelixServer.Services.Aforos
                 var aforo = Get(id);
                 aforo.Count = System.Math.Max(0, aforo.Count + change);
                 _repo.SetFieldsAsync(aforo, a => a.Count).GetAwaiter().GetResult();
+                AddHistoryAsync(aforo).GetAwaiter().GetResult();
                 return aforo;
             }
+        }
+
+        private Task AddHistoryAsync(Aforo aforo)
+        {
+            return _historyRepo.InsertAsync(new AforoHistory { AforoId = aforo.Id, Count = aforo.Count, Time = DateTime.UtcNow });
+        }
+
+        public void Execute(DeleteOldAforoHistoryCommand message, CancellationToken cancellationToken)
+        {
+            var days = _helixConfigService.AforoDaysLimit;
+            if (days > 0)
+                _historyRepo.Trim(days);
         }
     }
 }

@@ -10,5 +10,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Images
         Task<List<Image>> FindImagesBeforeAsync(DateTime limit);
 
         Task<bool> ExistsAsync(int id);
+
+        Task<List<Image>> FindImagesWithoutShaAsync();
     }
 }

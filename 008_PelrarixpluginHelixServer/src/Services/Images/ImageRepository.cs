@@ -42,5 +42,13 @@ namespace Pelrarix.plugin.HelixServer.Services.Images
             return candidates;
         }
 
+
+        /// <summary>
+        /// Return the images whose SHA is not set yet
+        /// </summary>
+        public Task<List<Image>> FindImagesWithoutShaAsync()
+        {
+            return Query.Where(c => c.SHA == null).OrderBy(c => c.Timestamp).Page(1, 25000).ToListAsync(600);
+        }
     }
 }

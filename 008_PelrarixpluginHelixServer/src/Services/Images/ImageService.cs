@@ -1,14 +1,18 @@
 using System;
 using System.Collections.Generic;
+using System.Security.Cryptography;
+using System.Threading;
 using System.Threading.Tasks;
 using NLog;
 using Pelrarix.Common.Disk;
 using Pelrarix.Common.EnvironmentInfo;
 using Pelrarix.Core.Datastore;
+using Pelrarix.Core.Messaging.Commands;
+using Pelrarix.plugin.HelixServer.Jobs.Commands;
 
 namespace Pelrarix.plugin.HelixServer.Services.Images
 {
-    public class ImageService : IImageService
+    public class ImageService : IImageService, IExecute<IntegrityCheckCommand>
     {
         private readonly IImageRepository _repo;
         private readonly IAppFolderInfo _appFolderInfo;
@@ -87,6 +91,24 @@ namespace Pelrarix.plugin.HelixServer.Services.Images
         {
             await _repo.SetFieldsAsync(image, m => m.PlateId)
                 .ConfigureAwait(false);
+        }
+
+        /// <summary>
+        /// Seals the images stored without a SHA: the SHA-256 of their file, that shows later whether the file was changed
+        /// </summary>
+        public void Execute(IntegrityCheckCommand message, CancellationToken cancellationToken)
+        {
+            foreach (var image in _repo.FindImagesWithoutShaAsync().GetAwaiter().GetResult())
+            {
+                if (cancellationToken.IsCancellationRequested)
+                    return;
+                if (image.Path == null || !_diskProvider.FileExists(image.Path))
+                    continue;
+                using (var sha = SHA256.Create())
+                using (var stream = _diskProvider.OpenReadStream(image.Path))
+                    image.SHA = BitConverter.ToString(sha.ComputeHash(stream)).Replace("-", "").ToLowerInvariant();
+                _repo.SetFieldsAsync(image, i => i.SHA).GetAwaiter().GetResult();
+            }
         }
     }
 }

@@ -116,7 +116,7 @@ namespace HelixServer.Processing.Tests
             using (var adam = new ModbusServer())
             {
                 Config(("SendEmailAlerts", true), ("SmtpHost", "127.0.0.1"), ("SmtpPort", smtp.Port), ("SmtpUsername", "helix"), ("SmtpPassword", "secret"),
-                       ("BlacklistAlertEmailBody", "$platenumber$ $direction$ $description$ $hitcount$"));
+                       ("BlacklistAlertEmailBody", "$platenumber$ $direction$ $description$ $hitcount$"), ("BlacklistLevenshteinDistance", 1));
                 var users = _host.Resolve<IUserService>();
                 var english = await users.AddAsync(new User { Username = "guard", Password = "x", Claims = new List<string> { "Basic" }, Email = "guard@example.com", Language = "en" });
                 var catalan = await users.AddAsync(new User { Username = "vigilant", Password = "x", Claims = new List<string> { "Basic" }, Email = "vigilant@example.com", Language = "ca" });
@@ -129,17 +129,17 @@ namespace HelixServer.Processing.Tests
                 var item = await _host.Resolve<IListItemService>().AddAsync(new ListItem { ListId = list.Id, Plate = "6666BBB", Description = "stolen van", Comments = "", ActiveFrom = DateTime.UtcNow.AddDays(-1), ActiveUntil = DateTime.UtcNow.AddDays(1) });
                 Actuator(102, ActuatorType.Blacklist, adam);
 
-                Read("6666BBB", 102, DateTime.Now, Closer);
+                Read("6666BBX", 102, DateTime.Now, Closer);
 
-                AssertSoon("1/1/[" + list.Id + "]", PlateSql("6666BBB", "\"IsAlarm\"||'/'||\"BlacklistAlarm\"||'/'||\"AlarmListIds\""));
+                AssertSoon("1/1/[" + list.Id + "]", PlateSql("6666BBX", "\"IsAlarm\"||'/'||\"BlacklistAlarm\"||'/'||\"AlarmListIds\""));
                 AssertSoon(1, "SELECT \"HitCount\" FROM \"ListItems\" WHERE \"Id\" = " + item.Id);
                 ProcessingHost.WaitFor(() => smtp.Messages.Count == 2 && adam.Coils[16]);
                 Assert.Equal((2, true), (smtp.Messages.Count, adam.Coils[16]));
                 var mails = smtp.Messages.OrderBy(m => m).ToList();
                 Assert.Contains("<guard@example.com>", mails[0]);
-                Assert.Contains("6666BBB getting closer stolen van 1", mails[0]);
+                Assert.Contains("6666BBX getting closer stolen van 1", mails[0]);
                 Assert.Contains("<vigilant@example.com>", mails[1]);
-                Assert.Contains("6666BBB apropant-se stolen van 1", mails[1]);
+                Assert.Contains("6666BBX apropant-se stolen van 1", mails[1]);
             }
         }
 

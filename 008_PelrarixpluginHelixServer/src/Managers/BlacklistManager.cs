@@ -126,6 +126,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
             lock (myLock)
             {
                 _secondsBetweenAlerts = _helixConfigService.SecondsBetweenAlerts;
+                _distance = _helixConfigService.BlacklistLevenshteinDistance;
             }
         }
 

@@ -31,7 +31,7 @@ using Pelrarix.plugin.HelixServer.SignalR;
 namespace Pelrarix.plugin.HelixServer.API.Lists
 {
     public class ListItemResourceModule : PelrarixDinamicRestModule<ListItemResource, ListItem>,
-        IHandleAsync<BlacklistEvent>
+        IHandleAsync<BlacklistEvent>, IHandleAsync<ListItemModifiedEvent>
     {
         private readonly Logger _logger;
         private readonly IListItemService _listItemService;
@@ -344,6 +344,12 @@ namespace Pelrarix.plugin.HelixServer.API.Lists
                 await BroadcastResourceChange(ModelAction.Modified, ListItemResourceMapper.ToResource(existing), new List<string> { group })
                     .ConfigureAwait(false);
             }
+        }
+
+        public async Task HandleAsync(ListItemModifiedEvent message)
+        {
+            await BroadcastResourceChange(ModelAction.Modified, ListItemResourceMapper.ToResource(message.Item), new List<string> { $"list:{message.Item.ListId}" })
+                .ConfigureAwait(false);
         }
     }
 }

@@ -32,7 +32,6 @@ namespace Pelrarix.plugin.HelixServer
             _container.Register<global::Nancy.Bootstrapper.INancyBootstrapper, NancyBootstrapper>();
             //register SignalR connection to start dependency resolver
             _container.AutoRegisterImplementations<PelrarixPersistentConnection>();
-            SignalrDependencyResolver.Register(_container);
         }
 
         public void Handle(PluginStartEvent message)

@@ -18,7 +18,6 @@ using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Core.PlateReaders;
 using Pelrarix.Framework.Tests;
 using Pelrarix.Host;
-using Pelrarix.plugin.HelixServer.SignalR;
 using Xunit;
 
 namespace HelixServer.Api.Tests
@@ -47,7 +46,6 @@ namespace HelixServer.Api.Tests
             config.SetValue("Helix6BaseUrl", BaseUrl);
             Bootstrap.Start(ctx, null, c => Container = c, c =>
             {
-                NoBroadcast.RegisterUnlessImplemented(c);
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader", EnvironmentImagesNumber = 1 });
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
             });

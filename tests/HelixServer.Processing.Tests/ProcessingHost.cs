@@ -2,6 +2,8 @@ using System;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using BeldeNix;
 using Pelrarix.Common.Composition;
@@ -11,7 +13,6 @@ using Pelrarix.Core.LifeCycle;
 using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Framework.Tests;
 using Pelrarix.Host;
-using Pelrarix.plugin.HelixServer.Events;
 using SyriRen;
 using Xunit;
 
@@ -19,7 +20,7 @@ namespace HelixServer.Processing.Tests
 {
     /// <summary>
     /// The framework started in this process with the HelixServer and Actuators plug-ins beside the tests, on databases
-    /// of its own, the API's start announced, plate images kept in a folder of its own.
+    /// of its own, the API on a free loopback port, plate images kept in a folder of its own.
     /// </summary>
     public sealed class ProcessingHost : IDisposable
     {
@@ -36,13 +37,18 @@ namespace HelixServer.Processing.Tests
             var config = new ConfigFileProvider(new AppFolderInfo(ctx));
             config.SetValue("MainDBName", CoreDb);
             config.SetValue("PostgresDBName", HelixDb);
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            BaseUrl = "http://127.0.0.1:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/helix6";
+            probe.Stop();
+            config.SetValue("Helix6BaseUrl", BaseUrl);
             Bootstrap.Start(ctx, null, c => Container = c, null);
-            Resolve<IEventAggregator>().PublishEvent(new APIStartedEvent());
             ImageFolder = Path.Combine(_data, "images");
             WaitFor(() => 1L.Equals(TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Users\"")));
         }
 
         public IContainer Container { get; private set; }
+        public string BaseUrl { get; }
         public string ImageFolder { get; }
 
         public T Resolve<T>() => Container.Resolve<T>();

@@ -287,7 +287,7 @@ namespace HelixServer.Processing.Tests
             var entrance = await Camera(zone.Id, 111, expected: VehicleDirection.GettingCloser);
             var exit = await Camera(zone.Id, 112);
             var aforos = _host.Resolve<IAforoService>();
-            if (DateTime.Now.Second > 50) await Task.Delay(TimeSpan.FromSeconds(61 - DateTime.Now.Second));
+            if (DateTime.Now.Second > 55) await Task.Delay(TimeSpan.FromSeconds(61 - DateTime.Now.Second));
             var aforo = await aforos.AddAsync(new Aforo { Name = "Park", EntranceCameraIds = new List<int> { entrance.Id }, ExitCameraIds = new List<int> { exit.Id }, ResetTime = DateTime.UtcNow });
 
             foreach (var (number, reader, direction) in new[] { ("9999A", 111, Closer), ("9999B", 111, Closer), ("9999C", 111, Closer), ("9999A", 112, 0), ("9999D", 111, Farther) })

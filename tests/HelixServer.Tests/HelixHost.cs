@@ -42,7 +42,6 @@ namespace HelixServer.Tests
             probe.Stop();
             Bootstrap.Start(ctx, null, c => Container = c, c =>
             {
-                HelixServer.Api.Tests.NoBroadcast.RegisterUnlessImplemented(c);
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader", EnvironmentImagesNumber = 1 });
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
             });

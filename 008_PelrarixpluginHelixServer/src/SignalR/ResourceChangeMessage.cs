@@ -1,3 +1,5 @@
+using Newtonsoft.Json;
+using Newtonsoft.Json.Converters;
 using Pelrarix.Core.Datastore.Events;
 
 namespace Pelrarix.plugin.HelixServer.SignalR
@@ -12,6 +14,7 @@ namespace Pelrarix.plugin.HelixServer.SignalR
         }
 
         public TResource Resource { get; private set; }
+        [JsonConverter(typeof(StringEnumConverter))]
         public ModelAction Action { get; private set; }
     }
 }

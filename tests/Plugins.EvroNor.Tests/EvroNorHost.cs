@@ -51,7 +51,6 @@ namespace Plugins.EvroNor.Tests
             config.SetValue("Helix6BaseUrl", BaseUrl);
             Bootstrap.Start(ctx, null, c => Container = c, c =>
             {
-                HelixServer.Api.Tests.NoBroadcast.RegisterUnlessImplemented(c);
                 for (var i = 0; i < 3; i++) c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
                 Sql("INSERT INTO \"EvroNor\" (\"CoreIP\", \"Username\", \"Password\") VALUES ('127.0.0.1', 'admin', 'secret')");
                 Sql("INSERT INTO \"EvroNorDevices\" (\"PlateReaderId\", \"EvroNorId\", \"FriendlyName\") VALUES (1, NULL, 'gate a'), (2, 'ds-2', 'Old name'), (3, NULL, 'Nowhere')");

@@ -113,13 +113,28 @@ namespace Pelrarix.Common.Composition
         }
     }
 
-    /// <summary>Builds the container over the named assemblies (loaded by name) and registers the startup context.</summary>
+    /// <summary>
+    /// Builds the container over the named assemblies (loaded by name; one that the program does not ship, such as
+    /// 006's Pelrarix.Windows, is left out) and registers the startup context.
+    /// </summary>
     public abstract class ContainerBuilderBase
     {
         protected ContainerBuilderBase(IStartupContext startupContext, string[] assemblyNames)
         {
-            Container = new Container(assemblyNames.Select(Assembly.Load));
+            Container = new Container(assemblyNames.Select(Load).Where(a => a != null));
             Container.Register(startupContext);
+        }
+
+        private static Assembly Load(string name)
+        {
+            try
+            {
+                return Assembly.Load(name);
+            }
+            catch (System.IO.FileNotFoundException)
+            {
+                return null;
+            }
         }
 
         public IContainer Container { get; private set; }

@@ -6,7 +6,6 @@ using System.Windows.Controls;
 using System.Text.RegularExpressions;
 using System.Windows.Input;
 using System.Windows.Threading;
-using Pelrarix.Core.Extensions;
 using Pelrarix.Core.Messaging.Events;
 using Pelrarix.OpsCenter.Events;
 using NLog;

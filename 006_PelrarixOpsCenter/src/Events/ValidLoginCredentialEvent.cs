@@ -1,0 +1,11 @@
+using Pelrarix.Common.Messaging;
+
+namespace Pelrarix.OpsCenter.Events
+{
+    public class ValidLoginCredentialEvent : IEvent
+    {
+        public ValidLoginCredentialEvent()
+        {
+        }
+    }
+}

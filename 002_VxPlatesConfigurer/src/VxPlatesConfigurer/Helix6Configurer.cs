@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
 using System.Runtime.CompilerServices;
-using System.Windows;
 using Pelrarix.plugin.HelixServer.Services.Authentication;
 using Pelrarix.plugin.HelixServer.Services.Cameras;
 using Pelrarix.plugin.HelixServer.Services.HelixConfiguration;

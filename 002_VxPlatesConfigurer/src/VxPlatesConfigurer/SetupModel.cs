@@ -62,7 +62,12 @@ namespace VxPlatesConfigurer
 
         public void InitializeDevices()
         {
-            var vx = GetAvailableDevices();
+            InitializeDevices(GetAvailableDevices());
+        }
+
+        /// <summary>Shows the cameras listed by the core that no configured device names.</summary>
+        internal void InitializeDevices(List<DataSource> vx)
+        {
             vx.RemoveAll(d => ConfiguredDevices.Any(c => c.FriendlyName.Equals(d.Name)));
             AvailableDevices.Clear();
             vx.ForEach(f => AvailableDevices.Add(f));

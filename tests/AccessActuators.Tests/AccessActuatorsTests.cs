@@ -1,5 +1,7 @@
 using System.Linq;
+using System.Net;
 using Access_Actuators;
+using Pelrarix.Framework.Tests;
 using Xunit;
 
 namespace AccessActuators.Tests
@@ -68,7 +70,7 @@ namespace AccessActuators.Tests
         [Fact]
         public void HikvisionSetsThePulseThenRaisesAndLowersOutputOne()
         {
-            using (var device = new HttpDevice())
+            using (var device = new HttpSink(AuthenticationSchemes.Basic))
             {
                 var hikvision = new ClsHikvisionDO();
                 Assert.True(hikvision.Initialize("127.0.0.1", device.Port, "admin", "secret", 20) && hikvision.Trigger());
@@ -84,7 +86,7 @@ namespace AccessActuators.Tests
         [Fact]
         public void AvigilonResetsConfiguresAndTriggersOutputZero()
         {
-            using (var device = new HttpDevice())
+            using (var device = new HttpSink(AuthenticationSchemes.Basic))
             {
                 var avigilon = new ClsAvigilonDO();
                 Assert.True(avigilon.Initialize("127.0.0.1", device.Port, "admin", "secret", 0, 300) && avigilon.Trigger());
@@ -99,7 +101,7 @@ namespace AccessActuators.Tests
         [Fact]
         public void DevicesFailWithoutCredentialsOrOnAnErrorAnswer()
         {
-            using (var device = new HttpDevice { Status = 500 })
+            using (var device = new HttpSink(AuthenticationSchemes.Basic) { Answer = path => (500, "") })
             {
                 var avigilon = new ClsAvigilonDO();
                 Assert.False(avigilon.Initialize("127.0.0.1", device.Port, "admin", "", 0, 300));

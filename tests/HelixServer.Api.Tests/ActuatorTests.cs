@@ -2,7 +2,7 @@ using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Threading.Tasks;
-using AccessActuators.Tests;
+using Pelrarix.Framework.Tests;
 using Xunit;
 
 namespace HelixServer.Api.Tests
@@ -20,7 +20,7 @@ namespace HelixServer.Api.Tests
         [Fact]
         public async Task Actuator_test_triggers_its_device_through_the_controller_its_type_names()
         {
-            using (var device = new HttpDevice())
+            using (var device = new HttpSink(AuthenticationSchemes.Basic))
             using (var admin = _host.Admin())
             {
                 Assert.Contains("AxisController", (await admin.Get("api/actuator/validtypes")).Select(t => (string)t));
@@ -30,7 +30,7 @@ namespace HelixServer.Api.Tests
                 await admin.Get("api/actuator/" + (int)actuator["id"] + "/test");
                 Assert.Equal(("GET", "/axis-cgi/io/output.cgi?action=2:/500%5C", "u", "p"), device.Requests.Select(r => (r.Method, r.Path, r.User, r.Password)).Last());
 
-                device.Status = 500;
+                device.Answer = path => (500, "");
                 await admin.Get("api/actuator/" + (int)actuator["id"] + "/test", HttpStatusCode.BadRequest);
             }
         }

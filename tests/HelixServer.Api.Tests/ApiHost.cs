@@ -1,23 +1,13 @@
 using System;
-using System.Diagnostics;
-using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
-using System.Net.Sockets;
 using System.Text;
-using System.Threading;
 using System.Threading.Tasks;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using Pelrarix.Common.Composition;
-using Pelrarix.Common.EnvironmentInfo;
-using Pelrarix.Core.Configuration;
-using Pelrarix.Core.LifeCycle;
-using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Core.PlateReaders;
 using Pelrarix.Framework.Tests;
-using Pelrarix.Host;
 using Xunit;
 
 namespace HelixServer.Api.Tests
@@ -27,49 +17,25 @@ namespace HelixServer.Api.Tests
     /// tests, on databases of its own and its API on a free loopback port; two plate readers in the core database
     /// (so the API's first start seeds cameras 1 and 3 as their readers and 2 as the first one's environment).
     /// </summary>
-    public class ApiHost : IDisposable
+    public class ApiHost : TestHost
     {
         public const string CoreDb = "pelrarix_h2_core";
         public const string HelixDb = "pelrarix_h2_helix6";
 
-        private readonly string _data = TestDb.TempFolder();
-
         public ApiHost()
         {
-            TestDb.Drop(CoreDb);
-            TestDb.Drop(HelixDb);
-            var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
-            var config = new ConfigFileProvider(new AppFolderInfo(ctx));
-            config.SetValue("MainDBName", CoreDb);
-            config.SetValue("PostgresDBName", HelixDb);
-            BaseUrl = "http://127.0.0.1:" + FreePort() + "/helix6";
-            config.SetValue("Helix6BaseUrl", BaseUrl);
-            Bootstrap.Start(ctx, null, c => Container = c, c =>
+            BaseUrl = FreeHelixUrl();
+            Start(CoreDb, HelixDb, BaseUrl, c =>
             {
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader", EnvironmentImagesNumber = 1 });
                 c.Resolve<IPlateReaderRepository>().Insert(new PlateReader { Type = "PCPelrarixReader" });
             });
-            var watch = Stopwatch.StartNew();
-            while (!3L.Equals(TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Cameras\"")) && watch.Elapsed < TimeSpan.FromSeconds(60))
-            {
-                Thread.Sleep(100);
-            }
+            WaitFor(() => 3L.Equals(TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Cameras\"")), 60);
             AdminApiKey = (string)TestDb.Scalar(HelixDb, "SELECT \"ApiKey\" FROM \"Users\" WHERE \"Id\" = 1");
         }
 
-        public IContainer Container { get; private set; }
         public string BaseUrl { get; }
         public string AdminApiKey { get; }
-        public string DataFolder => _data;
-
-        public static int FreePort()
-        {
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            var port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
-            return port;
-        }
 
         /// <summary>A client of the API (no redirect followed), with the API key header when one is given.</summary>
         public HttpClient Client(string apiKey = null, HttpClientHandler handler = null)
@@ -80,19 +46,6 @@ namespace HelixServer.Api.Tests
         }
 
         public HttpClient Admin() => Client(AdminApiKey);
-
-        public void Dispose()
-        {
-            Container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
-            try
-            {
-                Directory.Delete(_data, true);
-            }
-            catch (IOException)
-            {
-                // the logs of the handlers still stopping
-            }
-        }
     }
 
     public static class Http

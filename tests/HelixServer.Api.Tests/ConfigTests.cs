@@ -1,13 +1,10 @@
 using System;
 using System.Diagnostics;
-using System.IO;
 using System.Net;
 using System.Net.Http;
-using System.Net.Sockets;
-using System.Text;
-using System.Threading;
 using System.Threading.Tasks;
 using Newtonsoft.Json.Linq;
+using Pelrarix.Framework.Tests;
 using Xunit;
 
 namespace HelixServer.Api.Tests
@@ -70,46 +67,6 @@ namespace HelixServer.Api.Tests
                 Assert.Contains("Subject: [Helix6] SMTP test", sink.Message.Result);
                 Assert.Contains("ops@example.com", sink.Message.Result);
             }
-        }
-
-        /// <summary>An SMTP server on loopback that takes one mail and keeps its data.</summary>
-        private sealed class SmtpSink : IDisposable
-        {
-            private readonly TcpListener _listener = new TcpListener(IPAddress.Loopback, 0);
-
-            public SmtpSink()
-            {
-                _listener.Start();
-                Message = Task.Run(Receive);
-            }
-
-            public int Port => ((IPEndPoint)_listener.LocalEndpoint).Port;
-            public Task<string> Message { get; }
-
-            private async Task<string> Receive()
-            {
-                using (var client = await _listener.AcceptTcpClientAsync())
-                using (var reader = new StreamReader(client.GetStream(), Encoding.ASCII))
-                using (var writer = new StreamWriter(client.GetStream(), Encoding.ASCII) { AutoFlush = true, NewLine = "\r\n" })
-                {
-                    var data = new StringBuilder();
-                    writer.WriteLine("220 sink");
-                    string line;
-                    while ((line = reader.ReadLine()) != null && !line.StartsWith("QUIT"))
-                    {
-                        if (line.StartsWith("DATA"))
-                        {
-                            writer.WriteLine("354 go on");
-                            while ((line = reader.ReadLine()) != null && line != ".") data.AppendLine(line);
-                        }
-                        writer.WriteLine("250 ok");
-                    }
-                    writer.WriteLine("221 bye");
-                    return data.ToString();
-                }
-            }
-
-            public void Dispose() => _listener.Stop();
         }
     }
 }

@@ -4,9 +4,9 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading.Tasks;
-using AccessActuators.Tests;
 using Pelrarix.Core.Jobs;
 using Pelrarix.Core.PlateReaders.Events;
+using Pelrarix.Framework.Tests;
 using Pelrarix.plugin.Actuators;
 using Pelrarix.plugin.HelixServer.Managers;
 using Pelrarix.plugin.HelixServer.Services.Aforos;
@@ -166,7 +166,7 @@ namespace HelixServer.Processing.Tests
 
                 Assert.Equal(new[] { "phone", "tablet" }, pushes.Select(p => p.device_iden));
                 Assert.All(pushes, p => Assert.Equal((PushTypes.file, pushbullet.Url + "/files/file.jpg", "title", "body"), (p.type, p.file_url, p.title, p.body)));
-                var requests = pushbullet.Requests.ToList();
+                var requests = pushbullet.Requests.Select(r => $"{r.Method} {r.Path} {r.Headers} {r.Body}").ToList();
                 Assert.Equal(2, requests.Count);
                 Assert.StartsWith("POST /v2/upload-request", requests[0]);
                 Assert.Contains("Access-Token: key", requests[0]);

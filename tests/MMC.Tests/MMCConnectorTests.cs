@@ -10,6 +10,7 @@ using System.Threading.Tasks;
 using BeldeNix;
 using MMC;
 using MMCServer.MMC;
+using Pelrarix.Framework.Tests;
 using SyriRen;
 using Xunit;
 
@@ -35,7 +36,7 @@ public class MMCConnectorTests
     [Fact]
     public void OverHttpItPostsTheVehicleImageWithTheTokenAndAddsTheColourToTheMakeAndModel()
     {
-        var port = FreePort();
+        var port = Loopback.FreePort();
         var requests = new List<string>();
         using (var listener = new HttpListener())
         {
@@ -101,7 +102,7 @@ public class MMCConnectorTests
     [Fact]
     public void OverHttpAnAnswerOtherThanSuccessThrows()
     {
-        var port = FreePort();
+        var port = Loopback.FreePort();
         using (var listener = new HttpListener())
         {
             listener.Prefixes.Add($"http://127.0.0.1:{port}/");
@@ -117,14 +118,5 @@ public class MMCConnectorTests
             Assert.True(server.Wait(5000));
             Assert.Contains("NO_CREDIT", error.Message);
         }
-    }
-
-    private static int FreePort()
-    {
-        var probe = new TcpListener(IPAddress.Loopback, 0);
-        probe.Start();
-        var port = ((IPEndPoint)probe.LocalEndpoint).Port;
-        probe.Stop();
-        return port;
     }
 }

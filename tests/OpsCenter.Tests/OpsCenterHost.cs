@@ -2,21 +2,14 @@ using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Diagnostics;
-using System.IO;
-using System.Net;
-using System.Net.Sockets;
-using System.Threading;
 using Pelco.Phoenix.PluginHostInterfaces;
 using Pelrarix.Common.Composition;
 using Pelrarix.Common.EnvironmentInfo;
 using Pelrarix.Common.Messaging;
 using Pelrarix.Common.Serializer;
-using Pelrarix.Core.Configuration;
-using Pelrarix.Core.LifeCycle;
 using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Core.PlateReaders.Events;
 using Pelrarix.Framework.Tests;
-using Pelrarix.Host;
 using Pelrarix.OpsCenter;
 using Pelrarix.OpsCenter.Events;
 using Pelrarix.plugin.EvroNor;
@@ -34,38 +27,25 @@ namespace OpsCenter.Tests
     /// own, the API on a free loopback port; a zone with the reader camera of plate reader 71, which the video-management
     /// server knows as "Gate" (ds-71), a blacklist and a whitelist. The client side: the plug-in logged in with the admin's API key.
     /// </summary>
-    public sealed class OpsCenterHost : IDisposable
+    public sealed class OpsCenterHost : TestHost
     {
         public const string CoreDb = "pelrarix_x1_core";
         public const string HelixDb = "pelrarix_x1_helix6";
         public const int PlateReader = 71;
 
-        private readonly string _data = TestDb.TempFolder();
-        private IContainer _container;
-
         public OpsCenterHost()
         {
-            TestDb.Drop(CoreDb);
-            TestDb.Drop(HelixDb);
-            var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
-            var config = new ConfigFileProvider(new AppFolderInfo(ctx));
-            config.SetValue("MainDBName", CoreDb);
-            config.SetValue("PostgresDBName", HelixDb);
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            BaseUrl = "http://127.0.0.1:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/helix6";
-            probe.Stop();
-            config.SetValue("Helix6BaseUrl", BaseUrl);
-            Bootstrap.Start(ctx, null, c => _container = c, null);
+            BaseUrl = FreeHelixUrl();
+            Start(CoreDb, HelixDb, BaseUrl);
             WaitFor(() => 1L.Equals(TestDb.Scalar(HelixDb, "SELECT COUNT(*) FROM \"Users\"")));
 
-            ApiKey = _container.Resolve<IUserService>().GetAsync(1).Result.ApiKey;
-            var zone = _container.Resolve<IZoneService>().AddAsync(new Zone { Name = "Gate", Active = true, ScheduleIds = new List<int>(), UserIds = new List<int>() }).Result;
-            Camera = _container.Resolve<ICameraService>().AddAsync(new Camera { Name = "Gate", ZoneId = zone.Id, PlateReaderId = PlateReader, Type = CameraType.Reader, Active = true, ReportType = ReportType.Both }).Result;
-            _container.Resolve<IReaderToDeviceService>().Insert(new ReaderToDeviceModel { PlateReaderId = PlateReader, EvroNorId = "ds-71", FriendlyName = "Gate" });
+            ApiKey = Resolve<IUserService>().GetAsync(1).Result.ApiKey;
+            var zone = Resolve<IZoneService>().AddAsync(new Zone { Name = "Gate", Active = true, ScheduleIds = new List<int>(), UserIds = new List<int>() }).Result;
+            Camera = Resolve<ICameraService>().AddAsync(new Camera { Name = "Gate", ZoneId = zone.Id, PlateReaderId = PlateReader, Type = CameraType.Reader, Active = true, ReportType = ReportType.Both }).Result;
+            Resolve<IReaderToDeviceService>().Insert(new ReaderToDeviceModel { PlateReaderId = PlateReader, EvroNorId = "ds-71", FriendlyName = "Gate" });
             foreach (var type in new[] { ListType.Blacklist, ListType.Whitelist })
             {
-                _container.Resolve<IPlateListService>().AddAsync(new PlateList { Name = type.ToString(), Type = type, Color = System.Drawing.Color.Red, ZoneId = zone.Id, OwnerId = 1, UserIds = new List<int>() }).Wait();
+                Resolve<IPlateListService>().AddAsync(new PlateList { Name = type.ToString(), Type = type, Color = System.Drawing.Color.Red, ZoneId = zone.Id, OwnerId = 1, UserIds = new List<int>() }).Wait();
             }
 
             Plugin = new Plugin();
@@ -86,29 +66,11 @@ namespace OpsCenter.Tests
                 PlateNumber = number, NumCharacters = number.Length, PlateCountry = "ESP", VehicleMake = "", VehicleModel = "", VehicleColor = "",
                 PlatePosition = new[] { 20, 30, 120, 60 }, GlobalConfidence = 90
             };
-            _container.Resolve<IEventAggregator>().PublishEvent(new PlateReadedEvent(plate, PlateReader));
+            Publish(new PlateReadedEvent(plate, PlateReader));
         }
 
         /// <summary>Waits up to 20 s for the condition.</summary>
-        public static bool WaitFor(Func<bool> condition)
-        {
-            var watch = Stopwatch.StartNew();
-            while (!condition() && watch.Elapsed < TimeSpan.FromSeconds(20)) Thread.Sleep(50);
-            return condition();
-        }
-
-        public void Dispose()
-        {
-            _container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
-            try
-            {
-                Directory.Delete(_data, true);
-            }
-            catch (IOException)
-            {
-                // the logs of the handlers still stopping
-            }
-        }
+        public static bool WaitFor(Func<bool> condition) => WaitFor(condition, 20);
     }
 
     [CollectionDefinition("OpsCenter")]

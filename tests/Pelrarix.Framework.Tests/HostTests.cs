@@ -9,10 +9,8 @@ using Pelrarix.Common.EnvironmentInfo;
 using Pelrarix.Common.Licensing;
 using Pelrarix.Core.Configuration;
 using Pelrarix.Core.Jobs;
-using Pelrarix.Core.LifeCycle;
 using Pelrarix.Core.Messaging.Commands;
 using Pelrarix.Core.Messaging.Events;
-using Pelrarix.Host;
 using Pelrarix.plugin.FrameworkProbe;
 using Xunit;
 
@@ -21,11 +19,6 @@ namespace Pelrarix.Framework.Tests
     public class HostTests : IDisposable
     {
         private const string Database = "pelrarix_fw_host";
-        private static readonly Lazy<bool> FreshDatabase = new Lazy<bool>(() =>
-        {
-            TestDb.Drop(Database);
-            return true;
-        });
 
         private readonly string _data = TestDb.TempFolder();
         private readonly List<IContainer> _started = new List<IContainer>();
@@ -33,24 +26,15 @@ namespace Pelrarix.Framework.Tests
         /// <summary>Starts the framework in this process as 023 does, with the plug-ins beside the tests (the probe).</summary>
         private IContainer Start()
         {
-            var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
-            new ConfigFileProvider(new AppFolderInfo(ctx)).SetValue("MainDBName", Database);
-            Assert.True(FreshDatabase.Value);
-            IContainer container = null;
-            Bootstrap.Start(ctx, null, c => container = c, null);
+            var container = TestHost.Boot(_data, Database);
             _started.Add(container);
             return container;
         }
 
-        private static void Stop(IContainer container)
-        {
-            container.Resolve<IEventAggregator>().PublishEvent(new ApplicationShutdownRequested());
-        }
-
         public void Dispose()
         {
-            _started.ForEach(Stop);
-            Directory.Delete(_data, true);
+            _started.ForEach(TestHost.Stop);
+            TestHost.Delete(_data);
         }
 
         [Fact]
@@ -144,7 +128,7 @@ namespace Pelrarix.Framework.Tests
             Assert.Equal("42", first.Resolve<IConfigService>().GetValue("ProbeValue", 42, true));
             Assert.Equal("1", first.Resolve<IConfigService>().GetValue("ProbeDefault", 1));
             first.Resolve<IConfigFileProvider>().SetValue("Helix6BaseUrl", "http://127.0.0.1:8080");
-            Stop(first);
+            TestHost.Stop(first);
 
             var second = Start();
             Assert.Equal("42", second.Resolve<IConfigService>().GetValue("ProbeValue", 7));

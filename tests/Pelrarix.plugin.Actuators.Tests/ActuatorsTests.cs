@@ -5,10 +5,10 @@ using System.Net;
 using System.Net.Sockets;
 using System.Text;
 using System.Threading.Tasks;
-using AccessActuators.Tests;
 using NLog;
 using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Core.PlateReaders.Events;
+using Pelrarix.Framework.Tests;
 using Pelrarix.plugin.Actuators.Controllers;
 using Xunit;
 
@@ -94,7 +94,7 @@ namespace Pelrarix.plugin.Actuators.Tests
         [Fact]
         public void Http_devices_are_triggered_with_the_actuator_credentials()
         {
-            using (var device = new HttpDevice())
+            using (var device = new HttpSink(AuthenticationSchemes.Basic))
             {
                 Link(24, ActuatorType.Authorized, Add("AxisController", device.Port, 2, "admin", period: 500),
                      Add("HikvisionController", device.Port, user: "admin", period: 20), Add("AvigilonController", device.Port, user: "admin", state: 0, period: 300));

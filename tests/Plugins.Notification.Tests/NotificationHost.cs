@@ -1,50 +1,22 @@
 using System;
-using System.Collections.Concurrent;
-using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading.Tasks;
 using BeldeNix;
-using Pelrarix.Common.Composition;
-using Pelrarix.Common.EnvironmentInfo;
-using Pelrarix.Common.Messaging;
-using Pelrarix.Core.Configuration;
-using Pelrarix.Core.LifeCycle;
-using Pelrarix.Core.Messaging.Events;
 using Pelrarix.Framework.Tests;
-using Pelrarix.Host;
 using SyriRen;
 using Xunit;
 
 namespace Plugins.Notification.Tests
 {
     /// <summary>The framework started as 023 does, with the plug-ins beside the tests, on the test class's own database.</summary>
-    public sealed class NotificationHost : IDisposable
+    public sealed class NotificationHost : TestHost
     {
-        private static readonly ConcurrentDictionary<string, bool> Dropped = new ConcurrentDictionary<string, bool>();
-        private readonly string _data = TestDb.TempFolder();
-
         public NotificationHost(string database)
         {
-            Dropped.GetOrAdd(database, d => { TestDb.Drop(d); return true; });
-            var ctx = new StartupContext("data=" + _data, "dbhost=127.0.0.1");
-            new ConfigFileProvider(new AppFolderInfo(ctx)).SetValue("MainDBName", database);
-            Bootstrap.Start(ctx, null, c => Container = c, null);
-        }
-
-        public IContainer Container { get; private set; }
-
-        public void Publish<T>(T message) where T : class, IEvent
-        {
-            Container.Resolve<IEventAggregator>().PublishEvent(message);
-        }
-
-        public void Dispose()
-        {
-            Publish(new ApplicationShutdownRequested());
-            Directory.Delete(_data, true);
+            Start(database);
         }
 
         public static AlprPlate Plate(string number)

@@ -87,7 +87,7 @@ namespace Pelrarix.Common.Composition
         {
             foreach (var type in GetImplementations(typeof(TContract)))
             {
-                if (!IsTypeRegistered(type)) _kernel.Bind(type).ToSelf().InSingletonScope();
+                if (!IsTypeRegistered(type)) _kernel.Bind(type).ToSelf();
                 if (type != typeof(TContract)) _kernel.Bind(typeof(TContract)).ToMethod(c => c.Kernel.Get(type));
             }
         }

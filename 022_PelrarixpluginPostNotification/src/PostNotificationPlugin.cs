@@ -87,12 +87,12 @@ namespace Pelrarix.plugin.PostNotification {
             xmlString = xmlString.Replace("$left$",  string.Format("{0}", message.Plate.PlatePosition[0]));
             xmlString = xmlString.Replace("$bottom$",  string.Format("{0}", message.Plate.PlatePosition[3]));
             xmlString = xmlString.Replace("$right$",  string.Format("{0}", message.Plate.PlatePosition[2]));
-            xmlString = xmlString.Replace("$absolutetop$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[1] / message.Plate.ImageOcr.Height));
-            xmlString = xmlString.Replace("$absoluteteleft$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[0] / message.Plate.ImageOcr.Width));
-            xmlString = xmlString.Replace("$absolutebottom$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[3] / message.Plate.ImageOcr.Height));
-            xmlString = xmlString.Replace("$absoluteright$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[2] / message.Plate.ImageOcr.Width));
-            xmlString = xmlString.Replace("$width$", message.Plate.ImageOcr.Width.ToString());
-            xmlString = xmlString.Replace("$height$",message.Plate.ImageOcr.Height.ToString());
+            xmlString = xmlString.Replace("$absolutetop$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[1] / message.Plate.ImageOcr?.Height));
+            xmlString = xmlString.Replace("$absoluteteleft$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[0] / message.Plate.ImageOcr?.Width));
+            xmlString = xmlString.Replace("$absolutebottom$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[3] / message.Plate.ImageOcr?.Height));
+            xmlString = xmlString.Replace("$absoluteright$", String.Format("{0:N2}", (double)message.Plate.PlatePosition[2] / message.Plate.ImageOcr?.Width));
+            xmlString = xmlString.Replace("$width$", message.Plate.ImageOcr?.Width.ToString());
+            xmlString = xmlString.Replace("$height$",message.Plate.ImageOcr?.Height.ToString());
             xmlString = xmlString.Replace("$make$",message.Plate.VehicleMake.ToString());
             xmlString = xmlString.Replace("$model$",message.Plate.VehicleModel.ToString());
             xmlString = xmlString.Replace("$vehiclecolor$", message.Plate.VehicleColor.ToString());
@@ -107,9 +107,9 @@ namespace Pelrarix.plugin.PostNotification {
                 xmlString = xmlString.Replace("$latitude$","");
                 xmlString = xmlString.Replace("$longitude$","");
             }
-            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
-            xmlString = xmlString.Replace("$sizeinbytes$", imageBytes.Length.ToString());
-            var base64Image = Convert.ToBase64String(imageBytes);
+            var imageBytes = message.Plate.ImageOcr?.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
+            xmlString = xmlString.Replace("$sizeinbytes$", imageBytes?.Length.ToString());
+            var base64Image = Convert.ToBase64String(imageBytes ?? new byte[0]);
             xmlString = xmlString.Replace("$base64jpeg$",base64Image);
 
             return xmlString;
@@ -121,12 +121,12 @@ namespace Pelrarix.plugin.PostNotification {
             xmlString = xmlString.Replace("$cameraid$", model.CameraId);
             xmlString = xmlString.Replace("$confidence$", string.Format("{0:N2}", message.Plate.GlobalConfidence));
             xmlString = xmlString.Replace("$charheight$", string.Format("{0:N2}", message.Plate.AvgDigitsHeight));
-            xmlString = xmlString.Replace("$top$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[1] / message.Plate.ImageOcr.Height));
-            xmlString = xmlString.Replace("$left$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[0] / message.Plate.ImageOcr.Width));
-            xmlString = xmlString.Replace("$bottom$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[3] / message.Plate.ImageOcr.Height));
-            xmlString = xmlString.Replace("$right$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[2] / message.Plate.ImageOcr.Width));
-            xmlString = xmlString.Replace("$width$", message.Plate.ImageOcr.Width.ToString());
-            xmlString = xmlString.Replace("$height$", message.Plate.ImageOcr.Height.ToString());
+            xmlString = xmlString.Replace("$top$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[1] / message.Plate.ImageOcr?.Height));
+            xmlString = xmlString.Replace("$left$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[0] / message.Plate.ImageOcr?.Width));
+            xmlString = xmlString.Replace("$bottom$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[3] / message.Plate.ImageOcr?.Height));
+            xmlString = xmlString.Replace("$right$", string.Format("{0:N2}", (double)message.Plate.PlatePosition[2] / message.Plate.ImageOcr?.Width));
+            xmlString = xmlString.Replace("$width$", message.Plate.ImageOcr?.Width.ToString());
+            xmlString = xmlString.Replace("$height$", message.Plate.ImageOcr?.Height.ToString());
             xmlString = xmlString.Replace("$country$", message.Plate.PlateCountry.ToString());
             xmlString = xmlString.Replace("$make$", message.Plate.VehicleMake.ToString());
             xmlString = xmlString.Replace("$model$", message.Plate.VehicleModel.ToString());
@@ -143,9 +143,9 @@ namespace Pelrarix.plugin.PostNotification {
                 xmlString = xmlString.Replace("$latitude$", "");
                 xmlString = xmlString.Replace("$longitude$", "");
             }
-            var imageBytes = message.Plate.ImageOcr.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
-            xmlString = xmlString.Replace("$sizeinbytes$", imageBytes.Length.ToString());
-            var base64Image = Convert.ToBase64String(imageBytes);
+            var imageBytes = message.Plate.ImageOcr?.GetImageBytesAs(VxImage.ImageType.VX_JPEG);
+            xmlString = xmlString.Replace("$sizeinbytes$", imageBytes?.Length.ToString());
+            var base64Image = Convert.ToBase64String(imageBytes ?? new byte[0]);
             xmlString = xmlString.Replace("$base64jpeg$", base64Image);
             return xmlString;
         }

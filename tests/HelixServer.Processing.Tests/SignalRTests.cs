@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 using Microsoft.AspNet.SignalR.Client;
+using Microsoft.AspNet.SignalR.Client.Transports;
 using Newtonsoft.Json.Linq;
 using Pelrarix.Core.PlateReaders.Events;
 using Pelrarix.plugin.HelixServer.Events;
@@ -25,7 +26,7 @@ namespace HelixServer.Processing.Tests
             _host = host;
         }
 
-        /// <summary>A SignalR client of the plug-in's connection keeping the plates pushed to it ("number action").</summary>
+        /// <summary>A SignalR client of the plug-in's connection, long polling, keeping the plates pushed to it ("number action").</summary>
         private sealed class Client : IDisposable
         {
             private readonly Connection _connection;
@@ -39,7 +40,7 @@ namespace HelixServer.Processing.Tests
                     var message = JObject.Parse(data);
                     if ((string)message["name"] == "plate") Plates.Enqueue(message["body"]["resource"]["plateNumber"] + " " + message["body"]["action"]);
                 };
-                _connection.Start().Wait();
+                _connection.Start(new LongPollingTransport()).Wait();
             }
 
             public Task Login(string apiKey) => _connection.Send(new SignalRLoginInfo { Name = "login", Body = new LoginInfo { ApiKey = apiKey } });
@@ -77,7 +78,7 @@ namespace HelixServer.Processing.Tests
                 Assert.True(admin.Got("SIGNAL2 Created"));
                 await guarding.Login(guard.ApiKey);
                 read("SIGNAL3");
-                Assert.True(guarding.Got("SIGNAL3 Created"));
+                Assert.True(guarding.Got("SIGNAL3 Created") && admin.Got("SIGNAL3 Created"));
 
                 Assert.Equal(new[] { "SIGNAL1", "SIGNAL3" }, guarding.Plates.Where(p => p.EndsWith("Created")).Select(p => p.Split(' ')[0]));
                 Assert.Empty(strange.Plates.Concat(anonymous.Plates));

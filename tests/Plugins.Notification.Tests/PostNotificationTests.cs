@@ -80,6 +80,14 @@ namespace Plugins.Notification.Tests
             Assert.Equal(string.Format("{0:N2}", 0.1), (string)blacklist.Element("top"));
             Assert.Equal(string.Format("{0:N2}", 0.6), (string)blacklist.Element("right"));
             Assert.Equal((-3.25).ToString(), (string)blacklist.Element("longitude"));
+
+            var withoutImage = NotificationHost.Plate("BLACK3");
+            withoutImage.ImageOcr = null; // as 008 publishes it: the image is delivered by path
+            _host.Publish(new PlateBlacklistEvent(withoutImage, 1));
+            blacklist = await Received();
+            Assert.Equal("BLACK3", (string)blacklist.Element("platenumber"));
+            Assert.Equal((-3.25).ToString(), (string)blacklist.Element("longitude"));
+            Assert.All(new[] { "top", "right", "width", "height", "sizeinbytes", "base64jpeg" }, k => Assert.Equal("", (string)blacklist.Element(k)));
         }
 
         [Fact]

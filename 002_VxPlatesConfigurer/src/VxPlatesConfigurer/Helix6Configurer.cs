@@ -185,6 +185,19 @@ namespace VxPlatesConfigurer
             var defaultSched = _scheduleService.AllAsync().GetAwaiter().GetResult()
                 .Where(s => s.Description.Equals("dranetia global schedule", StringComparison.CurrentCultureIgnoreCase)).
                 FirstOrDefault();
+            if (defaultSched == null)
+            {
+                defaultSched = _scheduleService.AddAsync(new Schedule()
+                {
+                    ActiveFrom = DateTime.MinValue,
+                    ActiveUntil = DateTime.MaxValue,
+                    AuthExpressionIds = new List<int>(),
+                    Description = "Dranetia global schedule",
+                    Global = true,
+                    Id=0,
+                    TimeFrameIds = new List<int>(),
+                }).GetAwaiter().GetResult();
+            }
 
             if (!_zoneService.All().Any())
             {
@@ -215,7 +228,7 @@ namespace VxPlatesConfigurer
             if (_zoneService.All().Count == 1 || SelectedZone != null)
             {
                 //The only one, assigning to the helix default zone
-                var zone = SelectedZone;
+                var zone = SelectedZone ?? _zoneService.All().First();
                 if (!zone.ScheduleIds.Contains(defaultSched.Id))
                 {
                     zone.ScheduleIds.Add(defaultSched.Id);

@@ -54,7 +54,7 @@ namespace MMC
         private readonly Processer _processer;
 
         private Dictionary<int, ImageType> _roiToImageType;
-        private int _defaultImageType;
+        private int _defaultImageType = -1;
 
         public MMCConnector(string mmc_code, string serverUrl)
         {
@@ -153,7 +153,7 @@ namespace MMC
         /// <returns></returns>
         private ImageType ExtractImageType(AlprPlate plate)
         { 
-            if (_defaultImageType > 0 && _defaultImageType < 2)
+            if (_defaultImageType >= 0 && _defaultImageType < 2)
             {
                 return (ImageType)_defaultImageType;
             }

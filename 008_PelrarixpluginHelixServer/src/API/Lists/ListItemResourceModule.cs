@@ -162,6 +162,7 @@ namespace Pelrarix.plugin.HelixServer.API.Lists
             catch (Exception e)
             {
                 _logger.Error(e);
+                throw;
             }
         }
 

@@ -147,7 +147,10 @@ namespace Pelrarix.plugin.HelixServer.API.Plates
                                 }
                                 _logger.Trace("Adding to zipfile {0}", i.Path);
 
-                                await _diskProvider.OpenReadStream(i.Path).CopyToAsync(output).ConfigureAwait(false);
+                                using (var input = _diskProvider.OpenReadStream(i.Path))
+                                {
+                                    await input.CopyToAsync(output).ConfigureAwait(false);
+                                }
                             }
                             catch (ModelNotFoundException)
                             {

@@ -67,7 +67,7 @@ namespace Pelrarix.plugin.HelixServer.Datastore
 	        _sc = sc;
 
 			_dbType = DatabaseType.SQLite;
-			if ("postgres".Equals(_configFileProvider.Helix6DB, StringComparison.InvariantCultureIgnoreCase) || TryPostgres())
+			if ("postgres".Equals(_configFileProvider.Helix6DB, StringComparison.InvariantCultureIgnoreCase) || (!"sqlserver".Equals(_configFileProvider.Helix6DB, StringComparison.InvariantCultureIgnoreCase) && TryPostgres()))
 			{
 				_dbType = DatabaseType.Postgres;
 			}

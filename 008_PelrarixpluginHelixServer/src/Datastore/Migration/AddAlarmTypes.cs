@@ -48,14 +48,16 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
             using (IDbCommand command = dbcon.CreateCommand())
             {
                 command.Transaction = trans;
-                command.CommandText = $"SELECT \"Id\",\"SpeedLimit\" from \"Zones\" WHERE \"ParentZoneId\" = {zoneId}";
+                command.CommandText = $"SELECT \"Id\",\"SpeedLimit\",\"ProwlingTimesDetected\",\"ProwlingMinutes\" from \"Zones\" WHERE \"ParentZoneId\" = {zoneId}";
                 using (IDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
                     {
                         Int32 zoneId2 = reader.GetInt32(0);
                         Int32 speedLimit = reader.GetInt32(1);
-                        zones.Add(new Zone() { Id = zoneId2, SpeedLimit = speedLimit });
+                        Int32 prowlingTimes = reader.GetInt32(2);
+                        Int32 prowlingMinutes = reader.GetInt32(3);
+                        zones.Add(new Zone() { Id = zoneId2, SpeedLimit = speedLimit, ProwlingTimesDetected = prowlingTimes, ProwlingMinutes = prowlingMinutes });
                     }
                 }
             }
@@ -107,7 +109,7 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
                 childZones.AddRange(GetAllChildZones(dbcon, trans, zone.Id));
             }
             zones.AddRange(childZones);
-            return zones;
+            return zones.GroupBy(z => z.Id).Select(g => g.First()).ToList();
         }
 
         private List<Camera> GetAllCameras(IDbConnection dbcon, IDbTransaction trans, String condition)
@@ -256,7 +258,7 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
                     }
                 }
 
-                String sql = "SELECT COUNT(*) FROM \"Plates\" WHERE \"PlateNumber\" = @Param1 AND \"ZoneId\" = @Param2 AND TakenOn >= @Param3 AND TakenOn <= @Param4";
+                String sql = "SELECT COUNT(*) FROM \"Plates\" WHERE \"PlateNumber\" = @Param1 AND \"ZoneId\" = @Param2 AND \"TakenOn\" >= @Param3 AND \"TakenOn\" <= @Param4";
 
                 _logger.Debug($"Checking prowling for {alarms.Count} plates");
                 Int64 counter = 0;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using Newtonsoft.Json;
 using Pelrarix.Core.Datastore.Migration.Framework;
@@ -24,20 +25,25 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
             {
                 cmd.Transaction = trans;
                 cmd.CommandText = "SELECT \"Id\" FROM \"PlateLists\"";
+                var ids = new List<int>();
                 using (var reader = cmd.ExecuteReader())
                 {
                     while (reader.Read())
                     {
-                        var id = reader.GetInt32(0);
-                        using (var cmd2 = dbcon.CreateCommand())
-                        {
-                            cmd2.Transaction = trans;
-                            cmd2.CommandText = "UPDATE \"PlateLists\" SET \"Version\" = @Param1, \"Guid\" = @Param2 WHERE \"Id\" = @Param3";
-                            cmd2.AddParameter("@Param1", Guid.NewGuid().ToString().Replace("-", ""));
-                            cmd2.AddParameter("@Param2", Guid.NewGuid().ToString().Replace("-", ""));
-                            cmd2.AddParameter("@Param3", id);
-                            cmd2.ExecuteNonQuery();
-                        }
+                        ids.Add(reader.GetInt32(0));
+                    }
+                }
+
+                foreach (var id in ids)
+                {
+                    using (var cmd2 = dbcon.CreateCommand())
+                    {
+                        cmd2.Transaction = trans;
+                        cmd2.CommandText = "UPDATE \"PlateLists\" SET \"Version\" = @Param1, \"Guid\" = @Param2 WHERE \"Id\" = @Param3";
+                        cmd2.AddParameter("@Param1", Guid.NewGuid().ToString().Replace("-", ""));
+                        cmd2.AddParameter("@Param2", Guid.NewGuid().ToString().Replace("-", ""));
+                        cmd2.AddParameter("@Param3", id);
+                        cmd2.ExecuteNonQuery();
                     }
                 }
             }

@@ -51,7 +51,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
                                 _plateService.FindByPlateAndCameraIdInGivenTimeAsync(plate.PlateNumber,
                                     section.EntranceCameraId,
                                     section.MaximumSeconds).ConfigureAwait(false);
-                        var entrancePlate = plates.SingleOrDefault();
+                        var entrancePlate = plates.OrderByDescending(p => p.TakenOn.ToUniversalTime()).FirstOrDefault();
 
                         if (entrancePlate != null)
                         {

@@ -169,7 +169,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Alerts
             var address = _helixConfigService.AlertEmailFromAddress;
             var name = _helixConfigService.AlertEmailFromName;
 
-            _from = new MailAddress(address, name);
+            _from = address.IsNotNullOrWhiteSpace() ? new MailAddress(address, name) : null;
 
             _blacklistSubject = _helixConfigService.BlacklistAlertEmailSubject;
             _blacklistBody = _helixConfigService.BlacklistAlertEmailBody;

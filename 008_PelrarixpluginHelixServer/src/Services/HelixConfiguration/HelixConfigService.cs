@@ -492,9 +492,9 @@ namespace Pelrarix.plugin.HelixServer.Services.HelixConfiguration
 
                 // the parameter key is valid! 
                 // save parameter value only if it differs from the current value 
-                if (!config.Value.ToString().Equals(storedValue.ToString()))
+                if (!Convert.ToString(config.Value).Equals(storedValue.ToString()))
                 {
-                    SetValue(config.Key, config.Value.ToString());
+                    SetValue(config.Key, Convert.ToString(config.Value));
                 }
             }
 
@@ -535,9 +535,14 @@ namespace Pelrarix.plugin.HelixServer.Services.HelixConfiguration
             Ensure.That(key, () => key).IsNotNullOrWhiteSpace();
 
             EnsureCache();
+            var cache = _cache;
+            if (!cache.Any())
+            {
+                cache = _repository.All().ToDictionary(c => c.Key.ToLower(), c => c.Value);
+            }
             string dbValue;
 
-            if (_cache.TryGetValue(key, out dbValue)
+            if (cache.TryGetValue(key, out dbValue)
                 && dbValue != null && !string.IsNullOrEmpty(dbValue))
             {
                 return dbValue;

@@ -218,11 +218,21 @@ namespace Pelrarix.plugin.HelixServer.Services.Lists
         {
             if (_configService.EncryptLists)
             {
+                var oldPassword = _password;
                 _password = _configService.EncryptPassword;
                 try
                 {
                     _listItemRepository.All().AsParallel().ForAll(listItem =>
                     {
+                        if (oldPassword != null && oldPassword != _password && listItem.Plate.Length >= 20)
+                        {
+                            try
+                            {
+                                byte[] oldBytes = AESThenHMAC.SimpleDecryptWithPassword(Convert.FromBase64String(listItem.Plate), oldPassword);
+                                listItem.Plate = Encoding.UTF8.GetString(oldBytes);
+                            }
+                            catch (Exception) { }
+                        }
                         if (listItem.Plate.Length < 20)
                         {
                             var itemEncrypted = EncryptItem(listItem);
@@ -274,6 +284,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Lists
                 {
                     items = _cache.Get(listId.ToString(), () => this._listItemRepository.FindByListId(listId).ToList());
                 }
+                items = new List<ListItem>(items);
             }
 
             return items;
@@ -313,7 +324,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Lists
 
         public void UpdateRenewItemsExpirationAsync(int listId)
         {
-            var items = new List<ListItem>(FindByListId(listId));
+            var items = FindByListId(listId);
             var limitDate = DateTime.UtcNow.AddYears(1);
 
             items.ForEach(s =>

@@ -56,6 +56,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Schedules
 		public async Task<Authorization> UpdateAsync(Authorization model)
 		{
 			model.RequestedOn = DateTime.Now;
+			model.Plate = model.Plate.ToUpperInvariant();
 			return await _authorizationRepository.UpdateAsync(model).ConfigureAwait(false);
 		}
 	}

@@ -65,6 +65,11 @@ namespace Pelrarix.plugin.HelixServer.Services.Zones
 				throw new ModelUpdateNotAllowedException(typeof(Zone), oldZone.Id, "Too many parent zones");
 			}
 
+			if (IsOwnAncestor(zone))
+			{
+				throw new ModelUpdateNotAllowedException(typeof(Zone), oldZone.Id, "Zone cannot be its own parent or a parent of its parents");
+			}
+
 			var z = await _repo.UpdateAsync(zone).ConfigureAwait(false);
 			_internalCache.Set(z.Id.ToString(), z);
             if (!(new HashSet<int>(oldZone.UserIds).SetEquals(z.UserIds)))
@@ -90,6 +95,26 @@ namespace Pelrarix.plugin.HelixServer.Services.Zones
 			}
 
 			return zone.ParentZoneId == 0 || IsValidParent(_internalCache.Find(zone.ParentZoneId.ToString()), count + 1);
+		}
+
+		private bool IsOwnAncestor(Zone zone)
+		{
+			var visited = new HashSet<int>();
+			var parentId = zone.ParentZoneId;
+			while (parentId != 0 && visited.Add(parentId))
+			{
+				if (parentId == zone.Id)
+				{
+					return true;
+				}
+				var parent = _internalCache.Find(parentId.ToString());
+				if (parent == null)
+				{
+					return false;
+				}
+				parentId = parent.ParentZoneId;
+			}
+			return false;
 		}
 
 		public async Task DeleteAsync(int id)

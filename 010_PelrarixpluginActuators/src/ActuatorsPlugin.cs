@@ -107,6 +107,10 @@ namespace Pelrarix.plugin.Actuators
                     {
                         _logger.Warn("Item not found: " + ex.Message, ex);
                     }
+                    catch (InvalidOperationException ex)
+                    {
+                        _logger.Warn("No single controller found for actuator {0}: {1}", actuatorId, ex.Message);
+                    }
                 }
             }
         }
@@ -189,6 +193,10 @@ namespace Pelrarix.plugin.Actuators
                     catch (ModelNotFoundException ex)
                     {
                         _logger.Warn("Item not found: " + ex.Message, ex);
+                    }
+                    catch (InvalidOperationException ex)
+                    {
+                        _logger.Warn("No single controller found for actuator {0}: {1}", actuatorId, ex.Message);
                     }
                 }
             }

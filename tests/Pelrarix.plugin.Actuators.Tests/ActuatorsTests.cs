@@ -147,11 +147,16 @@ namespace Pelrarix.plugin.Actuators.Tests
         }
 
         [Fact]
-        public void Unknown_actuator_type_is_an_error()
+        public void Unknown_actuator_type_is_skipped_and_the_next_actuator_is_triggered()
         {
-            Link(25, ActuatorType.Authorized, Add("BarrierController", 502));
+            using (var adam = new ModbusServer())
+            {
+                Link(25, ActuatorType.Authorized, Add("BarrierController", 502), Add("Adam6050Controller", adam.Port, 4));
 
-            Assert.Throws<InvalidOperationException>(() => _host.Resolve<ActuatorsPlugin>().Handle(new PlateAuthorizedEvent(HostFixture.Plate("8888HHH"), 25)));
+                _host.Resolve<ActuatorsPlugin>().Handle(new PlateAuthorizedEvent(HostFixture.Plate("8888HHH"), 25));
+
+                Assert.True(adam.Coils[20]);
+            }
         }
     }
 }

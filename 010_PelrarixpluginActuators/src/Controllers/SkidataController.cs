@@ -97,6 +97,10 @@ namespace Pelrarix.plugin.Actuators.Controllers
                 {
                     // Just continue loop
                 }
+                finally
+                {
+                    socket.Close();
+                }
             }
 
             _logger.Error("Error sending command to Skidata actuator. No valid host.");

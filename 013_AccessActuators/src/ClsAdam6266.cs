@@ -127,8 +127,6 @@ namespace Access_Actuators
                     // reset to the original state
                     if (adamModbus.Modbus().ForceSingleCoil(addr, !bState) == false)
                         result = false;
-                    else
-                        result = true;
                 }
                 catch (Exception ex)
                 {

@@ -26,7 +26,9 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
             using (var cmd = dbcon.CreateCommand()) {
                 cmd.Transaction = trans;
                 cmd.CommandText = @"SELECT ""Id"",""OcrImageId"",""PlatePosition"" FROM ""Plates"" ORDER BY ""Id""";
-                using (var reader = cmd.ExecuteReader()) {
+                var rows = new DataTable();
+                using (var source = cmd.ExecuteReader()) rows.Load(source);
+                using (var reader = rows.CreateDataReader()) {
                     while (reader.Read()) {
                         int id = reader.GetInt32(0);
                         int imageId = reader.GetInt32(1);
@@ -34,7 +36,7 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
 
                         using (var update = dbcon.CreateCommand()) {
                             update.Transaction = trans;
-                            update.CommandText = "UPDATE Images SET PlatePosition = @Param1  WHERE Id = @Param2";
+                            update.CommandText = "UPDATE \"Images\" SET \"PlatePosition\" = @Param1  WHERE \"Id\" = @Param2";
                             update.AddParameter("@Param1", pos);
                             update.AddParameter("@Param2", imageId);
                             update.ExecuteNonQuery();

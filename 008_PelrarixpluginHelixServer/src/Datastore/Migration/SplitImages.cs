@@ -36,7 +36,9 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
          {
             cmd.Transaction = trans;
             cmd.CommandText = "SELECT \"Id\",\"ImageIds\" FROM \"Plates\" ORDER BY \"Id\"";
-            using( var reader = cmd.ExecuteReader() )
+            var rows = new DataTable();
+            using( var source = cmd.ExecuteReader() ) rows.Load( source );
+            using( var reader = rows.CreateDataReader() )
             {
                while( reader.Read() )
                {
@@ -53,7 +55,7 @@ namespace Pelrarix.plugin.HelixServer.Datastore.Migration
                      using( var updateCmd = dbcon.CreateCommand() )
                      {
                         updateCmd.Transaction = trans;
-                        updateCmd.CommandText = "UPDATE Plates SET OcrImageId = @Param1, EnvImageIds = @Param2 WHERE Id = @Param3";
+                        updateCmd.CommandText = "UPDATE \"Plates\" SET \"OcrImageId\" = @Param1, \"EnvImageIds\" = @Param2 WHERE \"Id\" = @Param3";
                         updateCmd.AddParameter( "@Param1", ocrImageId);
                         updateCmd.AddParameter( "@Param2", imageIdsData );
                         updateCmd.AddParameter( "@Param3", plateId);

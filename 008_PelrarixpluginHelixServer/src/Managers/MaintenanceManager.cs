@@ -85,7 +85,7 @@ namespace Pelrarix.plugin.HelixServer.Managers
         {
             var email = _helixConfigService.AlertEmailFromAddress;
             var name = _helixConfigService.AlertEmailFromName;
-            _from = new MailAddress(email, name);
+            _from = email.IsNotNullOrWhiteSpace() ? new MailAddress(email, name) : null;
         }
     }
 }

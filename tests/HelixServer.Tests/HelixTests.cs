@@ -56,6 +56,8 @@ namespace HelixServer.Tests
             for (var i = 1; i <= 5; i++) chain.Add(await AddZone("Level " + i, chain.Last().Id));
             await Assert.ThrowsAsync<ModelCreateNotAllowedException>(() => AddZone("Level 6", chain.Last().Id));
             Assert.Equal(chain.Skip(1).Select(z => z.Id).OrderBy(i => i), zones.GetAllChildZones(chain[0].Id).Select(z => z.Id).OrderBy(i => i));
+            var loop = new Zone { Id = chain[1].Id, Name = "Level 1", ParentZoneId = chain[3].Id, ScheduleIds = new List<int>(), UserIds = new List<int>() };
+            await Assert.ThrowsAsync<ModelUpdateNotAllowedException>(() => zones.UpdateAsync(loop));
 
             await Assert.ThrowsAsync<ModelDeleteNotAllowedException>(() => zones.DeleteAsync(chain[4].Id));
             var cameras = _host.Resolve<ICameraService>();
@@ -94,6 +96,8 @@ namespace HelixServer.Tests
             config.SaveConfigDictionary(new Dictionary<string, object> { { "EncryptLists", true } });
             Assert.DoesNotContain("ABC", (string)TestDb.Scalar(HelixHost.HelixDb, stored));
             await items.AddAsync(item("1234DEF"));
+            Assert.Equal("1234ABC,1234DEF,1234XYZ", await search("1234%"));
+            config.SaveConfigDictionary(new Dictionary<string, object> { { "EncryptPassword", "changed password" } });
             Assert.Equal("1234ABC,1234DEF,1234XYZ", await search("1234%"));
 
             config.SaveConfigDictionary(new Dictionary<string, object> { { "EncryptLists", false } });

@@ -123,6 +123,14 @@ namespace HelixServer.Api.Tests
                 {
                     await client.Get("api/zone");
                 }
+                var list = await admin.Send(HttpMethod.Post, "api/platelist", new { name = "Admin's", color = "#ff0000", userIds = new int[0], zoneId = 1 }, HttpStatusCode.Created);
+                var item = await admin.Send(HttpMethod.Post, "api/listitem", new { listId = (int)list["id"], plate = "CD5678", description = "Kept", activeFrom = DateTime.UtcNow, activeUntil = DateTime.UtcNow.AddYears(1) }, HttpStatusCode.Created);
+                var lists = await admin.Send(HttpMethod.Post, "api/user", new { username = "listkeeper", password = "pw", claims = new[] { "Lists" }, language = "en" }, HttpStatusCode.Created);
+                using (var client = _host.Client((string)lists["apiKey"]))
+                {
+                    item["description"] = "Changed";
+                    await client.Send(HttpMethod.Put, "api/listitem/" + item["id"], item, HttpStatusCode.Forbidden);
+                }
             }
         }
     }

@@ -218,11 +218,12 @@ namespace HelixServer.Processing.Tests
             await _host.Resolve<ISectionService>().AddAsync(new Section { Name = "Tunnel", Distance = 1000, MaximumSeconds = 600, EntranceCameraId = entrance.Id, ExitCameraId = exit.Id });
 
             var now = DateTime.Now;
+            Read("4444DDD", 104, now.AddSeconds(-30));
             Read("4444DDD", 104, now.AddSeconds(-20));
-            AssertSoon(1L, "SELECT COUNT(*) FROM \"Plates\" WHERE \"PlateNumber\" = '4444DDD'");
+            AssertSoon(2L, "SELECT COUNT(*) FROM \"Plates\" WHERE \"PlateNumber\" = '4444DDD'");
             Read("4444DDD", 105, now);
 
-            AssertSoon("0/0,1/180", PlateSql("4444DDD", "\"SpeedAlarm\"||'/'||round(\"Speed\")"));
+            AssertSoon("0/0,0/0,1/180", PlateSql("4444DDD", "\"SpeedAlarm\"||'/'||round(\"Speed\")"));
         }
 
         [Fact]

@@ -19,8 +19,8 @@ namespace HelixServer.Api.Tests
     /// </summary>
     public class ApiHost : TestHost
     {
-        public const string CoreDb = "pelrarix_h2_core";
-        public const string HelixDb = "pelrarix_h2_helix6";
+        public const string CoreDb = "pelrarix_api_core";
+        public const string HelixDb = "pelrarix_api_helix6";
 
         public ApiHost()
         {

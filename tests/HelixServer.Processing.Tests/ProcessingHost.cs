@@ -14,8 +14,8 @@ namespace HelixServer.Processing.Tests
     /// </summary>
     public sealed class ProcessingHost : TestHost
     {
-        public const string CoreDb = "pelrarix_h3_core";
-        public const string HelixDb = "pelrarix_h3_helix6";
+        public const string CoreDb = "pelrarix_processing_core";
+        public const string HelixDb = "pelrarix_processing_helix6";
 
         public ProcessingHost()
         {

@@ -10,8 +10,8 @@ namespace HelixServer.Tests
     /// </summary>
     public class HelixHost : TestHost
     {
-        public const string CoreDb = "pelrarix_h1_core";
-        public const string HelixDb = "pelrarix_h1_helix6";
+        public const string CoreDb = "pelrarix_helix_core";
+        public const string HelixDb = "pelrarix_helix_helix6";
 
         public HelixHost()
         {

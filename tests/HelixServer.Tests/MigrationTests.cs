@@ -10,7 +10,7 @@ namespace HelixServer.Tests
 {
     public class MigrationTests
     {
-        private const string Database = "pelrarix_h1_upgrade";
+        private const string Database = "pelrarix_helix_upgrade";
 
         private static void MigrateUpTo(long version)
         {

@@ -29,8 +29,8 @@ namespace OpsCenter.Tests
     /// </summary>
     public sealed class OpsCenterHost : TestHost
     {
-        public const string CoreDb = "pelrarix_x1_core";
-        public const string HelixDb = "pelrarix_x1_helix6";
+        public const string CoreDb = "pelrarix_opscenter_core";
+        public const string HelixDb = "pelrarix_opscenter_helix6";
         public const int PlateReader = 71;
 
         public OpsCenterHost()

@@ -17,8 +17,8 @@ namespace Plugins.EvroNor.Tests
     /// </summary>
     public class EvroNorHost : TestHost
     {
-        public const string CoreDb = "pelrarix_e1_core";
-        public const string HelixDb = "pelrarix_e1_helix6";
+        public const string CoreDb = "pelrarix_evronor_core";
+        public const string HelixDb = "pelrarix_evronor_helix6";
 
         public EvroNorHost()
         {

@@ -13,7 +13,7 @@ namespace Plugins.Notification.Tests
 {
     public class JSONNotificationTests : IDisposable
     {
-        private const string Database = "pelrarix_p2_json";
+        private const string Database = "pelrarix_notification_json";
         private readonly LoopbackEndpoint _endpoint = new LoopbackEndpoint();
         private readonly NotificationHost _host = new NotificationHost(Database);
 

@@ -11,7 +11,7 @@ namespace Plugins.Notification.Tests
 {
     public class PostNotificationTests : IDisposable
     {
-        private const string Database = "pelrarix_p2_post";
+        private const string Database = "pelrarix_notification_post";
         private readonly LoopbackEndpoint _endpoint = new LoopbackEndpoint();
         private NotificationHost _host;
 

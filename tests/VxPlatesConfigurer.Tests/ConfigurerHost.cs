@@ -14,8 +14,8 @@ namespace VxPlatesConfigurer.Tests
     /// </summary>
     public class ConfigurerHost : IDisposable
     {
-        public const string CoreDb = "pelrarix_x2_core";
-        public const string HelixDb = "pelrarix_x2_helix6";
+        public const string CoreDb = "pelrarix_configurer_core";
+        public const string HelixDb = "pelrarix_configurer_helix6";
 
         private readonly string _data = Path.Combine(Path.GetTempPath(), "vxplates-" + Guid.NewGuid().ToString("N"));
 

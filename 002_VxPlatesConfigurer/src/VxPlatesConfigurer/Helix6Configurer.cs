@@ -97,53 +97,40 @@ namespace VxPlatesConfigurer
             set => NotifyPropertyChanged();
         }
 
+        /// <summary>The global schedule that authorizes all plates, created when missing.</summary>
+        private Schedule GetDefaultSchedule()
+        {
+            var defaultSchedule = _scheduleService.AllAsync().GetAwaiter().GetResult()
+                .Where(s => s.Description.Equals("dranetia global schedule", StringComparison.CurrentCultureIgnoreCase)).
+                FirstOrDefault();
+
+            if (defaultSchedule == null)
+            {
+                defaultSchedule = new Schedule()
+                {
+                    ActiveFrom = DateTime.MinValue,
+                    ActiveUntil = DateTime.MaxValue,
+                    AuthExpressionIds = new List<int>(),
+                    Description = "Dranetia global schedule",
+                    Global = true,
+                    Id=0,
+                    TimeFrameIds = new List<int>(),
+                };
+                // ReSharper disable once RedundantAssignment
+                defaultSchedule = _scheduleService.AddAsync(defaultSchedule).GetAwaiter().GetResult();
+            }
+            return defaultSchedule;
+        }
+
         public bool AuthorizeAll
         {
             get
             {
-                var defaultSchedule = _scheduleService.AllAsync().GetAwaiter().GetResult()
-                    .Where(s => s.Description.Equals("dranetia global schedule", StringComparison.CurrentCultureIgnoreCase)).
-                    FirstOrDefault();
-
-                if (defaultSchedule == null)
-                {
-                    defaultSchedule = new Schedule()
-                    {
-                        ActiveFrom = DateTime.MinValue,
-                        ActiveUntil = DateTime.MaxValue,
-                        AuthExpressionIds = new List<int>(),
-                        Description = "Dranetia global schedule",
-                        Global = true,
-                        Id=0,
-                        TimeFrameIds = new List<int>(),
-                    };
-                    // ReSharper disable once RedundantAssignment
-                    defaultSchedule = _scheduleService.AddAsync(defaultSchedule).GetAwaiter().GetResult();
-                }
-                return defaultSchedule.Global;
+                return GetDefaultSchedule().Global;
             }
             set
             {
-                var defaultSchedule = _scheduleService.AllAsync().GetAwaiter().GetResult()
-                    .Where(s => s.Description.Equals("dranetia global schedule", StringComparison.CurrentCultureIgnoreCase)).
-                    FirstOrDefault();
-
-                if (defaultSchedule == null)
-                {
-                    defaultSchedule = new Schedule()
-                    {
-                        ActiveFrom = DateTime.MinValue,
-                        ActiveUntil = DateTime.MaxValue,
-                        AuthExpressionIds = new List<int>(),
-                        Description = "Dranetia global schedule",
-                        Global = true,
-                        Id=0,
-                        TimeFrameIds = new List<int>(),
-                    };
-                    // ReSharper disable once RedundantAssignment
-                    defaultSchedule = _scheduleService.AddAsync(defaultSchedule).GetAwaiter().GetResult();
-                }
-
+                var defaultSchedule = GetDefaultSchedule();
                 defaultSchedule.Global = value;
                 _scheduleService.UpdateAsync(defaultSchedule).GetAwaiter().GetResult();
 
@@ -182,22 +169,7 @@ namespace VxPlatesConfigurer
         {
             var users = _userService.AllAsync().GetAwaiter().GetResult();
             var admin = users.Where(c => c.Claims.Contains("Admin")).FirstOrDefault();
-            var defaultSched = _scheduleService.AllAsync().GetAwaiter().GetResult()
-                .Where(s => s.Description.Equals("dranetia global schedule", StringComparison.CurrentCultureIgnoreCase)).
-                FirstOrDefault();
-            if (defaultSched == null)
-            {
-                defaultSched = _scheduleService.AddAsync(new Schedule()
-                {
-                    ActiveFrom = DateTime.MinValue,
-                    ActiveUntil = DateTime.MaxValue,
-                    AuthExpressionIds = new List<int>(),
-                    Description = "Dranetia global schedule",
-                    Global = true,
-                    Id=0,
-                    TimeFrameIds = new List<int>(),
-                }).GetAwaiter().GetResult();
-            }
+            var defaultSched = GetDefaultSchedule();
 
             if (!_zoneService.All().Any())
             {

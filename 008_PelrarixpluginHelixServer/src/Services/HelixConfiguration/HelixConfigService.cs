@@ -534,12 +534,7 @@ namespace Pelrarix.plugin.HelixServer.Services.HelixConfiguration
 
             Ensure.That(key, () => key).IsNotNullOrWhiteSpace();
 
-            EnsureCache();
-            var cache = _cache;
-            if (!cache.Any())
-            {
-                cache = _repository.All().ToDictionary(c => c.Key.ToLower(), c => c.Value);
-            }
+            var cache = EnsureCache();
             string dbValue;
 
             if (cache.TryGetValue(key, out dbValue)
@@ -595,14 +590,17 @@ namespace Pelrarix.plugin.HelixServer.Services.HelixConfiguration
 
         #region Cache stuff
 
-        private void EnsureCache()
+        /// <summary>The cached settings, loaded when empty; the caller reads the one returned, which a clear cannot empty.</summary>
+        private Dictionary<string, string> EnsureCache()
         {
             lock (_cache)
             {
-                if (!_cache.Any())
+                var cache = _cache;
+                if (!cache.Any())
                 {
-                    _cache = _repository.All().ToDictionary(c => c.Key.ToLower(), c => c.Value);
+                    _cache = cache = _repository.All().ToDictionary(c => c.Key.ToLower(), c => c.Value);
                 }
+                return cache;
             }
         }
 

@@ -51,12 +51,17 @@ namespace Pelrarix.plugin.HelixServer.Services.Lists
 
         private ListItem DecryptItem(ListItem item)
         {
-            if (_password != null)
+            return DecryptItem(item, _password);
+        }
+
+        private static ListItem DecryptItem(ListItem item, string password)
+        {
+            if (password != null)
             {
                 try
                 {
                     byte[] encryptedBytes = Convert.FromBase64String(item.Plate);
-                    encryptedBytes = AESThenHMAC.SimpleDecryptWithPassword(encryptedBytes, _password);
+                    encryptedBytes = AESThenHMAC.SimpleDecryptWithPassword(encryptedBytes, password);
 
                     item.Plate = Encoding.UTF8.GetString(encryptedBytes);
                 }
@@ -224,14 +229,9 @@ namespace Pelrarix.plugin.HelixServer.Services.Lists
                 {
                     _listItemRepository.All().AsParallel().ForAll(listItem =>
                     {
-                        if (oldPassword != null && oldPassword != _password && listItem.Plate.Length >= 20)
+                        if (oldPassword != _password && listItem.Plate.Length >= 20)
                         {
-                            try
-                            {
-                                byte[] oldBytes = AESThenHMAC.SimpleDecryptWithPassword(Convert.FromBase64String(listItem.Plate), oldPassword);
-                                listItem.Plate = Encoding.UTF8.GetString(oldBytes);
-                            }
-                            catch (Exception) { }
+                            DecryptItem(listItem, oldPassword);
                         }
                         if (listItem.Plate.Length < 20)
                         {

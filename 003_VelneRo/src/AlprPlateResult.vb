@@ -322,9 +322,11 @@ Public Class AlprPlateResult
             Return False
         End If
         If size_image_ocr_jpg <> 0 Then
-            _imageOcrJpeg = New [Byte](size_image_ocr_jpg) {}
+            _imageOcrJpeg = New [Byte](size_image_ocr_jpg - 1) {}
             Array.Copy(msg_alpr_raw, start_buf, _imageOcrJpeg, 0, size_image_ocr_jpg)
             start_buf += size_image_ocr_jpg
+        Else
+            _imageOcrJpeg = Nothing
         End If
 
         Dim unused_variables As Integer = alpr.ExtractInt32(msg_alpr_raw, start_buf)
@@ -340,9 +342,11 @@ Public Class AlprPlateResult
             Return False
         End If
         If size_image_ocr_jpg <> 0 Then
-            _imageEnvironmentJpeg = New [Byte](size_image_ocr_jpg) {}
+            _imageEnvironmentJpeg = New [Byte](size_image_ocr_jpg - 1) {}
             Array.Copy(msg_alpr_raw, start_buf, _imageEnvironmentJpeg, 0, size_image_ocr_jpg)
             start_buf += size_image_ocr_jpg
+        Else
+            _imageEnvironmentJpeg = Nothing
         End If
 
         unused_variables = alpr.ExtractInt32(msg_alpr_raw, start_buf)
@@ -384,13 +388,13 @@ Public Class AlprPlateResult
 
         _imageOcrTimeStamp = src_plate._imageOcrTimeStamp
         If src_plate._imageOcrJpeg IsNot Nothing Then
-            _imageOcrJpeg = New [Byte](src_plate._imageOcrJpeg.Length) {}
+            _imageOcrJpeg = New [Byte](src_plate._imageOcrJpeg.Length - 1) {}
             Array.Copy(src_plate._imageOcrJpeg, _imageOcrJpeg, src_plate._imageOcrJpeg.Length)
         End If
 
         _imageEnvironmentTimeStamp = src_plate._imageEnvironmentTimeStamp
         If src_plate._imageEnvironmentJpeg IsNot Nothing Then
-            _imageEnvironmentJpeg = New [Byte](src_plate._imageEnvironmentJpeg.Length) {}
+            _imageEnvironmentJpeg = New [Byte](src_plate._imageEnvironmentJpeg.Length - 1) {}
             Array.Copy(src_plate._imageEnvironmentJpeg, _imageEnvironmentJpeg, src_plate._imageEnvironmentJpeg.Length)
         End If
 

@@ -30,6 +30,7 @@ Public Class AlprResultsServer
             If _procError IsNot Nothing Then
                 _procError("AlprResultsServer Error: " + ex.Message)
             End If
+            Return
         End Try
 
         'Start asynchronous mode for accepting connections

@@ -23,7 +23,13 @@ Class HandleClientRequest 'Handle that a new connection was done
 
         'Set as asynchronous call for reading
         If _clientSocket.Connected Then
-            _networkStream.BeginRead(buffer_rcv, 0, buffer_rcv.Length, AddressOf ReadCallback, buffer_rcv)
+            Try
+                _networkStream.BeginRead(buffer_rcv, 0, buffer_rcv.Length, AddressOf ReadCallback, buffer_rcv)
+            Catch ex As Exception
+                'Connection reset or aborted ->close it
+                _networkStream.Close()
+                _clientSocket.Close()
+            End Try
         Else
             _networkStream.Close()
             _clientSocket.Close()
@@ -36,7 +42,15 @@ Class HandleClientRequest 'Handle that a new connection was done
     ''' </summary>
     ''' <param name="result"></param>
     Private Sub ReadCallback(ByVal result As IAsyncResult)
-        Dim read As Integer = _clientSocket.GetStream().EndRead(result)
+        Dim read As Integer
+        Try
+            read = _clientSocket.GetStream().EndRead(result)
+        Catch ex As Exception
+            'Connection reset or aborted ->close it
+            _networkStream.Close()
+            _clientSocket.Close()
+            Return
+        End Try
 
         'Connection closed?
         If read = 0 Then
@@ -58,6 +72,8 @@ Class HandleClientRequest 'Handle that a new connection was done
         If _cntAppender + read >= MAX_INCOMING_BUFFER Then
             'Error: too much packets in a single response
             'Stop reading from this connection
+            _networkStream.Close()
+            _clientSocket.Close()
             Return
         End If
 

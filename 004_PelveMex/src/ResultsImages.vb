@@ -22,6 +22,7 @@ Friend Class ResultsImages
         ' and Replace collapses it. For example, "C:\res\" joined with "Images" gives
         ' "C:\res\\Images", which becomes "C:\res\Images".
         path_result = String.Format("{0}\{1}", dir_results, DIR_IMAGES).Replace("\\", "\")
+        If dir_results.StartsWith("\\") Then path_result = "\" & path_result
         If (System.IO.Directory.Exists(path_result) = False) Then
             System.IO.Directory.CreateDirectory(path_result)
         End If
@@ -74,8 +75,11 @@ Friend Class ResultsImages
         ' FileMode.Create overwrites an existing file. Two saves with the same instance, plate and
         ' millisecond end up in one file.
         fs = New FileStream(file_name, FileMode.Create)
-        fs.Write(image_data, 0, image_data.Length)
-        fs.Close()
+        Try
+            fs.Write(image_data, 0, image_data.Length)
+        Finally
+            fs.Close()
+        End Try
 
     End Sub
 
@@ -97,8 +101,8 @@ Friend Class ResultsImages
         Dim delta_height As Integer
         Dim rect_pts As Point()
         Dim bmpContent As Bitmap
-        Dim gpx As Graphics
-        Dim pen_rect As Pen
+        Dim gpx As Graphics = Nothing
+        Dim pen_rect As Pen = Nothing
         Dim vx_res As VxImage
         plates_list = New List(Of Point())
         ' The outline is drawn 4 px outside the plate box on every side. A plate {10,20,110,50}
@@ -117,32 +121,35 @@ Friend Class ResultsImages
         If ((bmpContent Is Nothing)) Then
             Return Nothing
         End If
-        'Draw source image into the bitmap defined externally
-        gpx = Graphics.FromImage(bmpContent)
-        gpx.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-        ' Create pen.
-        pen_rect = New Pen(rect_color, CSng(rect_stroke_pixels))
-        ' Draw rectangle to screen.
-        For Each rect_pts In plates_list
-            If ((rect_pts Is Nothing) = False) Then
-                gpx.DrawPolygon(pen_rect, rect_pts)
-            End If
-        Next
-        pen_rect.Dispose()
-        'Wrap back to VxImage
-        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
-        'Release contexts
-        gpx.Dispose()
-        ' The bitmap is disposed only after vxCreateFromBitmap has read it into vx_res.
-        bmpContent.Dispose()
+        Try
+            'Draw source image into the bitmap defined externally
+            gpx = Graphics.FromImage(bmpContent)
+            gpx.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
+            ' Create pen.
+            pen_rect = New Pen(rect_color, CSng(rect_stroke_pixels))
+            ' Draw rectangle to screen.
+            For Each rect_pts In plates_list
+                If ((rect_pts Is Nothing) = False) Then
+                    gpx.DrawPolygon(pen_rect, rect_pts)
+                End If
+            Next
+            'Wrap back to VxImage
+            vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
+        Finally
+            pen_rect?.Dispose()
+            'Release contexts
+            gpx?.Dispose()
+            ' The bitmap is disposed only after vxCreateFromBitmap has read it into vx_res.
+            bmpContent.Dispose()
+        End Try
         Return vx_res
     End Function
 
     Public Function DrawTextOverlay(ByVal img_source As VxImage, ByVal text_overlay As String, ByVal text_position As Point, ByVal text_font As Font, ByVal text_fore_color As Color, ByVal text_background_color As Color) As VxImage
         Dim bmpContent As Bitmap
-        Dim gpx As Graphics
-        Dim myBrush As Brush
-        Dim brush_back As Brush
+        Dim gpx As Graphics = Nothing
+        Dim myBrush As Brush = Nothing
+        Dim brush_back As Brush = Nothing
         Dim padding As Single
         Dim pos As PointF
         Dim sizeText As SizeF
@@ -153,36 +160,39 @@ Friend Class ResultsImages
         If ((bmpContent Is Nothing) Or (text_font Is Nothing)) Then
             Return Nothing
         End If
-        'Draw source image into the bitmap defined externally
-        gpx = Graphics.FromImage(bmpContent)
-        gpx.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-        ' Create brush for drawing.
-        myBrush = New SolidBrush(text_fore_color)
-        brush_back = New SolidBrush(text_background_color)
-        padding = 2
-        pos = New PointF(text_position.X, text_position.Y)
-        ' Create background for plate, if required
-        If (text_background_color <> Color.Transparent) Then
-            'Font text_length
-            sizeText = gpx.MeasureString(text_overlay, text_font, pos, StringFormat.GenericDefault)
-            ' The background box is padded by 2 px on each side. Text measuring 80x14 at (10,10)
-            ' gets a box at (8,8) sized 84x18. Only Color.Transparent itself skips the fill; a
-            ' different colour with zero alpha is still drawn.
-            rect_text = New RectangleF((pos.X - padding), (pos.Y - padding), (sizeText.Width + padding + padding), (sizeText.Height + padding + padding))
-            gpx.FillRectangle(brush_back, rect_text)
-        End If
+        Try
+            'Draw source image into the bitmap defined externally
+            gpx = Graphics.FromImage(bmpContent)
+            gpx.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
+            ' Create brush for drawing.
+            myBrush = New SolidBrush(text_fore_color)
+            brush_back = New SolidBrush(text_background_color)
+            padding = 2
+            pos = New PointF(text_position.X, text_position.Y)
+            ' Create background for plate, if required
+            If (text_background_color <> Color.Transparent) Then
+                'Font text_length
+                sizeText = gpx.MeasureString(text_overlay, text_font, pos, StringFormat.GenericDefault)
+                ' The background box is padded by 2 px on each side. Text measuring 80x14 at (10,10)
+                ' gets a box at (8,8) sized 84x18. Only Color.Transparent itself skips the fill; a
+                ' different colour with zero alpha is still drawn.
+                rect_text = New RectangleF((pos.X - padding), (pos.Y - padding), (sizeText.Width + padding + padding), (sizeText.Height + padding + padding))
+                gpx.FillRectangle(brush_back, rect_text)
+            End If
 
-        ' Draw plate number string to screen.
-        gpx.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
-        gpx.DrawString(text_overlay, text_font, myBrush, pos)
-        'Wrap back to VxImage
-        vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
-        'Release contexts
-        myBrush.Dispose()
-        ' brush_back is created even when no background is drawn, so it is released on every path.
-        brush_back.Dispose()
-        gpx.Dispose()
-        bmpContent.Dispose()
+            ' Draw plate number string to screen.
+            gpx.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
+            gpx.DrawString(text_overlay, text_font, myBrush, pos)
+            'Wrap back to VxImage
+            vx_res = VxImage.vxCreateFromBitmap(bmpContent, 0, 95, VxImage.ImageType.VX_JPEG, 0, Nothing)
+        Finally
+            'Release contexts
+            myBrush?.Dispose()
+            ' brush_back is created even when no background is drawn, so it is released on every path.
+            brush_back?.Dispose()
+            gpx?.Dispose()
+            bmpContent.Dispose()
+        End Try
         Return vx_res
     End Function
 

@@ -141,6 +141,7 @@ Friend Class RunnersManager
         proc = Process.Start(process_info)
         ' Only a process that has already exited by now is treated as a failed launch.
         If (proc.HasExited = True) Then
+            proc.Dispose()
             Return False
         End If
 
@@ -193,10 +194,14 @@ Friend Class RunnersManager
     ''' <remarks>This gracefully kills any remaining ALPR instance running in the system. this is called before stopping the Manager</remarks>
     Public Sub Shutdown()
         GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "Shutting down runners...")
-        ' Each pass stops the runner at index 0. Only successful terminations shrink the list.
-        While _procALPR.Count > 0
-            Me.StopProcess(_procALPR(0).ID)
-        End While
+        ' Each tracked runner is stopped once. Only successful terminations shrink the list.
+        Dim runners As List(Of RunnerProcess)
+        SyncLock _mutex
+            runners = _procALPR.ToList()
+        End SyncLock
+        For Each runner_item As RunnerProcess In runners
+            Me.StopProcess(runner_item.ID)
+        Next
         GlobalVars.AddLog(ZalvinorLogLevel.LOG_INFO, "All runners off...")
     End Sub
 

@@ -205,7 +205,7 @@ Public Class ZalvinorAlprApi
 			Return config_doc.InstanceId
 
 		Catch ex As Exception
-			MsgBox(ex.Message)
+			If Environment.UserInteractive Then MsgBox(ex.Message)
 			AddLog(tLogLevel.LOG_EXCEPTION, $"Exception caught during ZalvinorALPR Manager initialization: {ex.Message}")
 			error_code = tStartError.ERROR_EXCEPTION
 			Return -1

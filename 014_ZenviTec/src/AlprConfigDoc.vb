@@ -757,7 +757,7 @@ Public Class AlprConfigDoc
         'ROI information
         _roiType = EnumTypeROI.ROI_NONE
         ' TypeROI is honoured only when at least one ROI was read and its bounding box starts at x
-        ' > 0 and y > 0. Otherwise the type stays ROI_NONE whatever the file says. CreateOSD must
+        ' >= 0 and y >= 0. Otherwise the type stays ROI_NONE whatever the file says. CreateOSD must
         ' run after ParseFile has filled _roiList, and it also overwrites _nLeft, _nTop, _nWidth
         ' and _nHeight.
         If CreateOSD() Then
@@ -803,10 +803,8 @@ Public Class AlprConfigDoc
                 _ocrComplexity = ExtractInt(tokenArray(0), _ocrComplexity)
                 _findPlateDepth = ExtractInt(tokenArray(1), _findPlateDepth)
             Case Else
-                ' More than two comma-separated values return False here. The speed and MMC
-                ' settings below are then skipped and keep their previous values. Load does not
-                ' look at this return value.
-                Return False
+                ' More than two comma-separated values make the file invalid.
+                Throw New ZalvinorAlprException(EnumCode.INVALID_PARAMETER, "Invalid parameter found <AnalyticsComplexity>")
         End Select
 
         '/*
@@ -880,9 +878,8 @@ Public Class AlprConfigDoc
             _nWidth = max_x - _nLeft + 1
             _nHeight = max_y - _nTop + 1
 
-            ' A ROI point on column 0 or row 0 makes this False, so a polygon touching the left or
-            ' top image edge turns ROI mode off.
-            Return _nLeft > 0 And _nTop > 0 And _nWidth > 0 And _nHeight > 0
+            ' A polygon touching the left or top image edge (column 0 or row 0) is accepted.
+            Return _nLeft >= 0 And _nTop >= 0 And _nWidth > 0 And _nHeight > 0
         Else
             Return False
         End If
@@ -923,125 +920,128 @@ Public Class AlprConfigDoc
         Dim insideSection As Boolean
 
         reader = New StreamReader(_alprConfigFile)
+        Try
 
-        ' Test for duplicated and missing keyword words  
-        line = reader.ReadLine()
-        insideSection = False
-        Do While Not line Is Nothing
-            ' First pass: lines inside ROI, country and user sections are skipped so that point
-            ' and country lines are not counted as settings. Section tags are matched
-            ' case-sensitively here but case-insensitively in the second pass. US state sections
-            ' are not among the skipped ones.
-            insideSection = ParsingInsideSection(line, insideSection)
-            If Not insideSection Then
-                If parseFileLine(line, tag, value) Then
-                    If Array.IndexOf(_tagNames, tag) = -1 Then
-                        'Unknown tag: ignored
-                    Else
-                        'Mark the number of occurreances of this variable: 
-                        _paramsCounter(tag) = CInt(_paramsCounter(tag)) + 1
-                    End If
-                End If
-            End If
+            ' Test for duplicated and missing keyword words  
             line = reader.ReadLine()
-        Loop
-
-        'Check the tag occurrences:
-        For Each item As DictionaryEntry In _paramsCounter
-            Select Case CInt(item.Value)
-                Case 1
-                    'regular condition.
-                Case 0
-                    'depends if mandatory.
-                    If _mandatoryTags.Contains(item.Key.ToString) Then
-                        Throw New ZalvinorAlprException(EnumCode.INVALID_PARAMETER, "Missing parameter found in configuration file: " & item.Key.ToString)
+            insideSection = False
+            Do While Not line Is Nothing
+                ' First pass: lines inside ROI, country and user sections are skipped so that point
+                ' and country lines are not counted as settings. Section tags are matched
+                ' case-sensitively here but case-insensitively in the second pass. US state sections
+                ' are not among the skipped ones.
+                insideSection = ParsingInsideSection(line, insideSection)
+                If Not insideSection Then
+                    If parseFileLine(line, tag, value) Then
+                        If Array.IndexOf(_tagNames, tag) = -1 Then
+                            'Unknown tag: ignored
+                        Else
+                            'Mark the number of occurreances of this variable: 
+                            _paramsCounter(tag) = CInt(_paramsCounter(tag)) + 1
+                        End If
                     End If
-                Case Is > 1
-                    ' A known tag given twice is rejected even when both values agree.
-                    Throw New ZalvinorAlprException(EnumCode.INVALID_PARAMETER, "Duplicated parameter found in configuration file: " & item.Key.ToString)
-            End Select
-        Next
-
-        ' Rewinds for the second pass. DiscardBufferedData must follow the Seek, otherwise
-        ' ReadLine would keep reading from the reader's stale buffer instead of the start of the
-        ' file.
-        reader.BaseStream.Seek(0, SeekOrigin.Begin)
-        reader.DiscardBufferedData()
-        line = reader.ReadLine()
-        Do While Not line Is Nothing
-            ' The section flags describe the current line. They are raised only after a begin tag
-            ' has been handled as an ordinary line. They are cleared as soon as the next line read
-            ' is the end tag. Neither tag line reaches the section handlers; both fall through to
-            ' parseFileLine, which rejects them for lacking a colon.
-            If insideRoiSection Then
-                Dim x2d = 0
-                Dim y2d = 0
-                ' Every line inside a ROI section must be "x, y" with non-negative integers. A
-                ' blank or malformed line throws instead of being skipped.
-                If ParseRoiLine(line, x2d, y2d) Then
-                    ' numSections(0) counts the BeginROI lines seen so far, so this indexes the
-                    ' ROI created for the current section.
-                    _roiList(numSections(0) - 1).Add(New Point(x2d, y2d))
                 End If
-            Else
-                If insideCountrySection Then
-                    Dim country_name = Trim(line)
-                    Dim country_instance As Country = _countries.GetCountry(country_name)
-                    ' Names unknown to the shared Countries table are dropped without an error.
-                    If Not country_instance Is Nothing Then
-                        _alprCountries.Add(country_instance)
+                line = reader.ReadLine()
+            Loop
+
+            'Check the tag occurrences:
+            For Each item As DictionaryEntry In _paramsCounter
+                Select Case CInt(item.Value)
+                    Case 1
+                        'regular condition.
+                    Case 0
+                        'depends if mandatory.
+                        If _mandatoryTags.Contains(item.Key.ToString) Then
+                            Throw New ZalvinorAlprException(EnumCode.INVALID_PARAMETER, "Missing parameter found in configuration file: " & item.Key.ToString)
+                        End If
+                    Case Is > 1
+                        ' A known tag given twice is rejected even when both values agree.
+                        Throw New ZalvinorAlprException(EnumCode.INVALID_PARAMETER, "Duplicated parameter found in configuration file: " & item.Key.ToString)
+                End Select
+            Next
+
+            ' Rewinds for the second pass. DiscardBufferedData must follow the Seek, otherwise
+            ' ReadLine would keep reading from the reader's stale buffer instead of the start of the
+            ' file.
+            reader.BaseStream.Seek(0, SeekOrigin.Begin)
+            reader.DiscardBufferedData()
+            line = reader.ReadLine()
+            Do While Not line Is Nothing
+                ' The section flags describe the current line. They are raised only after a begin tag
+                ' has been handled as an ordinary line. They are cleared as soon as the next line read
+                ' is the end tag. Neither tag line reaches the section handlers; both fall through to
+                ' parseFileLine, which rejects them for lacking a colon.
+                If insideRoiSection Then
+                    Dim x2d = 0
+                    Dim y2d = 0
+                    ' Every line inside a ROI section must be "x, y" with non-negative integers. A
+                    ' blank or malformed line throws instead of being skipped.
+                    If ParseRoiLine(line, x2d, y2d) Then
+                        ' numSections(0) counts the BeginROI lines seen so far, so this indexes the
+                        ' ROI created for the current section.
+                        _roiList(numSections(0) - 1).Add(New Point(x2d, y2d))
                     End If
                 Else
-                    If insideUsStateSection Then
+                    If insideCountrySection Then
                         Dim country_name = Trim(line)
-                        _alprStatesUSA.Add(country_name)
+                        Dim country_instance As Country = _countries.GetCountry(country_name)
+                        ' Names unknown to the shared Countries table are dropped without an error.
+                        If Not country_instance Is Nothing Then
+                            _alprCountries.Add(country_instance)
+                        End If
                     Else
-                        ' Lines in the user section are read past but not stored.
-                        If insideUserSection Then
+                        If insideUsStateSection Then
+                            Dim country_name = Trim(line)
+                            _alprStatesUSA.Add(country_name)
                         Else
-                            If parseFileLine(line, tag, value) Then
-                                ' Unknown tags are stored too, but ExtractVariables reads only
-                                ' known ones.
-                                _params(tag) = value
+                            ' Lines in the user section are read past but not stored.
+                            If insideUserSection Then
+                            Else
+                                If parseFileLine(line, tag, value) Then
+                                    ' Unknown tags are stored too, but ExtractVariables reads only
+                                    ' known ones.
+                                    _params(tag) = value
+                                End If
                             End If
                         End If
                     End If
                 End If
-            End If
 
-            'Advance to next line:
-            Dim linelower As String = line.ToLower()
-            If linelower.Equals(_roiTag(0).ToLower()) Then
-                numSections(0) += 1
-                _roiList.Add(New PointsList())
-            End If
-            If linelower.Equals(_roiTag(1).ToLower()) Then
-                numSections(1) += 1
-            End If
-            insideRoiSection = insideRoiSection Or line.ToLower.Equals(_roiTag(0).ToLower())
-            insideCountrySection = insideCountrySection Or line.ToLower.Equals(_countryTag(0).ToLower())
-            insideUsStateSection = insideUsStateSection Or line.ToLower.Equals(_usStateTag(0).ToLower())
-            insideUserSection = insideUserSection Or line.ToLower.Equals(_userTag(0).ToLower())
-            line = reader.ReadLine()
-            If line IsNot Nothing Then
-                If insideRoiSection Then
-                    insideRoiSection = Not line.ToLower().Equals(_roiTag(1).ToLower())
+                'Advance to next line:
+                Dim linelower As String = line.ToLower()
+                If linelower.Equals(_roiTag(0).ToLower()) Then
+                    numSections(0) += 1
+                    _roiList.Add(New PointsList())
                 End If
-                If insideCountrySection Then
-                    insideCountrySection = Not line.ToLower().Equals(_countryTag(1).ToLower())
+                If linelower.Equals(_roiTag(1).ToLower()) Then
+                    numSections(1) += 1
                 End If
-                If insideUsStateSection Then
-                    insideUsStateSection = Not line.ToLower().Equals(_usStateTag(1).ToLower())
+                insideRoiSection = insideRoiSection Or line.ToLower.Equals(_roiTag(0).ToLower())
+                insideCountrySection = insideCountrySection Or line.ToLower.Equals(_countryTag(0).ToLower())
+                insideUsStateSection = insideUsStateSection Or line.ToLower.Equals(_usStateTag(0).ToLower())
+                insideUserSection = insideUserSection Or line.ToLower.Equals(_userTag(0).ToLower())
+                line = reader.ReadLine()
+                If line IsNot Nothing Then
+                    If insideRoiSection Then
+                        insideRoiSection = Not line.ToLower().Equals(_roiTag(1).ToLower())
+                    End If
+                    If insideCountrySection Then
+                        insideCountrySection = Not line.ToLower().Equals(_countryTag(1).ToLower())
+                    End If
+                    If insideUsStateSection Then
+                        insideUsStateSection = Not line.ToLower().Equals(_usStateTag(1).ToLower())
+                    End If
+                    If insideUserSection Then
+                        ' The user section ends on any line that ends with EndUserParameters. The
+                        ' other sections need the whole line to match their end tag.
+                        insideUserSection = Not line.ToLower().EndsWith(_userTag(1).ToLower())
+                    End If
                 End If
-                If insideUserSection Then
-                    ' The user section ends on any line that ends with EndUserParameters. The
-                    ' other sections need the whole line to match their end tag.
-                    insideUserSection = Not line.ToLower().EndsWith(_userTag(1).ToLower())
-                End If
-            End If
-        Loop
+            Loop
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
         ' Every BeginROI needs a matching EndROI.
         If numSections(0) <> numSections(1) Then

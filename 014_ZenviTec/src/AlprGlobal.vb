@@ -200,25 +200,23 @@ Module AlprGlobal
 	End Function
 
 	''' <summary>
-	''' Decides on a timeout from the measured elapsed time, not from the result of WaitOne.
+	''' Decides on a timeout from the result of WaitOne, not from the measured elapsed time.
 	''' </summary>
 	Private Sub WaitAlprAsyncThreadToStart()
 		Dim t0 As Long = GetTime()
-		Dim tf As Long = 0
 		Dim bOk As Boolean = True
 
 		If ThreadAlprAsynchro._eventStartCheck IsNot Nothing Then
-			ThreadAlprAsynchro._eventStartCheck.WaitOne(TIMEOUT_EXIT_THREAD)
+			bOk = ThreadAlprAsynchro._eventStartCheck.WaitOne(TIMEOUT_EXIT_THREAD)
 		End If
 
-		tf = GetTime() - t0
 		' Resets the event so that a later start waits for a new signal instead of reusing this
 		' one.
 		ThreadAlprAsynchro._eventStartCheck.Reset()
 
 		' A wait that reached the full limit counts as a timeout, and the worker's running state
 		' then picks which error code is thrown.
-		If (tf >= TIMEOUT_EXIT_THREAD) Then
+		If (bOk = False) Then
 			If (_threadAlpr.IsRunning() = False) Then
 				Throw New ZalvinorAlprException(ZalvinorAlprErrorCode.ALPR_ERROR_ENGINE_NOT_INITIALIZED, "Cannot initialize ZalvinorALPR OCR Engine")
 			Else

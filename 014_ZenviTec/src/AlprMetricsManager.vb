@@ -30,6 +30,9 @@ Friend Class AlprMetricsManager
             _metrics.SetMultiplateRate(0)
             _metrics.SetOcrProcessingTime(0)
             _metrics.SetMotionRate(0)
+            _avgMotionRate = 0
+            _numMotionFrames = 0
+            _tMotion0 = 0
         End SyncLock
     End Sub
 

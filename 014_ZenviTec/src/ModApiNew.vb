@@ -74,7 +74,8 @@ Module ModApiNew
                 AlprGlobal.TraceLog.AddLog(ZalvinorLogLevel.LOG_FATAL, "Shutdown[]: From ZalvinorAlpr: Unexpected exception caught: " & ex.Message)
             End If
         Finally
-            If _bInited Then
+            _bInited = False
+            If AlprGlobal.TraceLog IsNot Nothing Then
                 AlprGlobal.TraceLog.Dispose()
             End If
         End Try

@@ -187,7 +187,7 @@ Friend Module ModApiOld
 
         Finally
 
-            If _bInited Then
+            If TraceLog IsNot Nothing Then
                 TraceLog.Dispose()
             End If
 

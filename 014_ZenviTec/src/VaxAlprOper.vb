@@ -29,15 +29,15 @@ Class VaxAlprOper
     End Sub
 
     ''' <summary>
-    ''' init_ocr throws VaxAlprException when the engine rejects the configuration. Only ids above 0
-    ''' count as running.
+    ''' init_ocr throws VaxAlprException when the engine rejects the configuration. Any id of 0 or
+    ''' above counts as running.
     ''' </summary>
     Public Function InitializeOCR(ByVal obj_config As AlprConfigDoc) As Boolean
         Me._ptrCfg = obj_config
         Me._isRunning = False
 
         Me._ocrAsyncID = init_ocr(obj_config)
-        Me._isRunning = (Me._ocrAsyncID > 0)
+        Me._isRunning = (Me._ocrAsyncID >= 0)
 
         Return Me._isRunning
     End Function

@@ -37,12 +37,12 @@ Friend Class VaxAlprOper
             ' the engine when creating the free-flow instance.
             Me._fnt_callback = AddressOf OnNewPlateDelegate
             Me._ocrAsyncID = init_ocr(obj_config, False)
-            res = (Me._ocrAsyncID > 0)
+            res = (Me._ocrAsyncID >= 0)
         End If
 
         If (Me._engine_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_SIGNALED) Or (Me._engine_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_BOTH) Then
             Me._ocrSyncID = init_ocr(obj_config, True)
-            res = (Me._ocrSyncID > 0)
+            res = (Me._ocrSyncID >= 0)
         End If
 
         Return res

@@ -22,6 +22,7 @@ Public Class VideoManager
 
     Private _video As IVideoSource = Nothing
     Private _tReconnect As Timers.Timer = Nothing
+    Private ReadOnly _reconnectLock As New Object()
 
     ' it stores the video stream the video subsystem is linked to
     Private _videoData As VideoSourceData = Nothing
@@ -45,7 +46,9 @@ Public Class VideoManager
         Try
             ' If the factory throws for an unsupported type, this assignment does not happen and
             ' _video keeps its earlier value.
-            _video = VideoStreamFactory(video_stream)
+            Dim new_video As IVideoSource = VideoStreamFactory(video_stream)
+            CloseVideoSubSystem()
+            _video = new_video
             OpenVideoSubSystem(video_stream)
         Catch ex As ZalvinorVideoException
             ' Nothing here means the factory threw and no earlier source exists: report OFF and
@@ -73,21 +76,24 @@ Public Class VideoManager
     End Function
 
     Public Function ShutdownVideoSubSystem() As Boolean
-        'stops reconnection timer
-        If Not _tReconnect Is Nothing Then
-            ' The timer is stopped and released before the stream is closed, so it schedules no
-            ' further reconnection of the stream being shut down.
-            RemoveHandler _tReconnect.Elapsed, AddressOf OnTimedEvent
-            _tReconnect.Stop()
-            _tReconnect.Dispose()
-            _tReconnect = Nothing
-        End If
+        SyncLock _reconnectLock
+            'stops reconnection timer
+            If Not _tReconnect Is Nothing Then
+                ' The timer is stopped and released before the stream is closed, so it schedules no
+                ' further reconnection of the stream being shut down.
+                RemoveHandler _tReconnect.Elapsed, AddressOf OnTimedEvent
+                _tReconnect.Stop()
+                _tReconnect.Dispose()
+                _tReconnect = Nothing
+            End If
 
-        'closes video session
-        CloseVideoSubSystem()
+            'closes video session
+            CloseVideoSubSystem()
 
-        'closes video source
-        _video = Nothing
+            'closes video source
+            _video = Nothing
+        End SyncLock
+        Return True
     End Function
 
     ''' <summary>
@@ -147,30 +153,33 @@ Public Class VideoManager
     ''' Timer that checks the state of the video session and restarts it
     ''' </summary>
     Private Sub OnTimedEvent(sender As Object, e As System.Timers.ElapsedEventArgs)
-        Try
-            ' The timer is disabled while handling so a slow close and reopen cannot overlap the
-            ' next tick. Re-enabling in Finally restarts the countdown with the interval
-            ' OpenVideoSubSystem may have just changed.
-            _tReconnect.Enabled = False
+        SyncLock _reconnectLock
+            If Not sender Is _tReconnect Then Return
+            Try
+                ' The timer is disabled while handling so a slow close and reopen cannot overlap the
+                ' next tick. Re-enabling in Finally restarts the countdown with the interval
+                ' OpenVideoSubSystem may have just changed.
+                _tReconnect.Enabled = False
 
-            'if there is a video source that is not receiving frames
-            If Not _video Is Nothing AndAlso _video.GetLastFrameElapsedTime >= 30000 Then
-                'try to reconnect video source
-                Try
-                    ' Reached only after 30 s or more without frames. A failed reopen is only
-                    ' logged, and the next tick, 30 s later, tries again.
-                    _logger.Info("Reconnection timeout on stream " & _videoData.ID)
-                    CloseVideoSubSystem()
-                    OpenVideoSubSystem(_videoData)
-                Catch ex As Exception
-                    _logger.Error(ex, "Error trigering timeout (" & _videoData.ID & "): " & ex.Message)
-                End Try
-            End If
+                'if there is a video source that is not receiving frames
+                If Not _video Is Nothing AndAlso _video.GetLastFrameElapsedTime >= 30000 Then
+                    'try to reconnect video source
+                    Try
+                        ' Reached only after 30 s or more without frames. A failed reopen is only
+                        ' logged, and the next tick, 30 s later, tries again.
+                        _logger.Info("Reconnection timeout on stream " & _videoData.ID)
+                        CloseVideoSubSystem()
+                        OpenVideoSubSystem(_videoData)
+                    Catch ex As Exception
+                        _logger.Error(ex, "Error trigering timeout (" & _videoData.ID & "): " & ex.Message)
+                    End Try
+                End If
 
-        Catch ex As Exception
-        Finally
-            _tReconnect.Enabled = True
-        End Try
+            Catch ex As Exception
+            Finally
+                _tReconnect.Enabled = True
+            End Try
+        End SyncLock
 
     End Sub
 

@@ -181,7 +181,7 @@ Public Class MsgPlate
         index = index + 1
         ' Each string goes out as an Int32 length followed by its text. Decode reads each pair
         ' back with one ExtractString.
-        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(_plate.NumCharacters), Nothing)
+        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(_plate.PlateNumber.Length), Nothing)
         index = index + 1
         aPk(index) = _dataParser.TypeToByteArray(_plate.PlateNumber, Nothing)
         index = index + 1
@@ -198,7 +198,7 @@ Public Class MsgPlate
 
         'Send the Plate Characters confidence
         Dim i As Integer
-        For i = 0 To _plate.NumCharacters - 1
+        For i = 0 To _plate.PlateNumber.Length - 1
             aPk(index) = _dataParser.TypeToByteArray(_plate.GetCharacterConfidence(i), Nothing)
             index = index + 1
         Next
@@ -259,11 +259,9 @@ Public Class MsgPlate
         index = index + 1
         ' Character count, then byte count. For example, "AB123" sends 5 and 10. The reader
         ' divides 10 \ 5 = 2 and decodes UTF-16.
-        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(_plate.NumCharacters), Nothing)
+        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(_plate.PlateNumber.Length), Nothing)
         index = index + 1
-        ' The byte count matches the UTF-16 text only while NumCharacters equals
-        ' PlateNumber.Length.
-        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(2 * _plate.NumCharacters), Nothing)
+        aPk(index) = _dataParser.TypeToByteArray(Convert.ToInt32(2 * _plate.PlateNumber.Length), Nothing)
         index = index + 1
         aPk(index) = _dataParser.TypeToByteArray(_plate.PlateNumber, System.Text.Encoding.Unicode)
         index = index + 1
@@ -342,7 +340,7 @@ Public Class PointsList
         ' Built on the first call and then reused. Points added or changed later are not reflected
         ' in the returned array.
         If _pointsArray Is Nothing Then
-            _pointsArray = New Integer(2 * Count) {}
+            _pointsArray = New Integer(2 * Count - 1) {}
             Dim i As Integer
             For i = 0 To Count - 1
                 _pointsArray((2 * i)) = Me(i).X

@@ -127,7 +127,7 @@ Public Class MessageTests
 
         Dim copy = DirectCast(square.Clone(), PointsList)
         Assert.Equal(4, copy.Id)
-        Assert.Equal({10, 10, 50, 10, 50, 50, 10, 50, 0}, copy.GetArray())
+        Assert.Equal({10, 10, 50, 10, 50, 50, 10, 50}, copy.GetArray())
         copy.NormalizeToScreen(40, 40)
         Assert.Equal(New Point(9, 9), copy(0))
         Assert.Equal(New Point(39, 39), copy(2))

@@ -171,6 +171,7 @@ Public Class Logger : Implements ILogger
         Dim dir_path As String = "${basedir}/logs/"
         If (_logDir IsNot Nothing) Then
             dir_path = (_logDir.Replace("\", "/") & "/").Replace("//", "/")
+            If (_logDir.Replace("\", "/").StartsWith("//")) Then dir_path = "/" & dir_path
         End If
         theTarget.FileName = dir_path & "vaxalpr.log"
         theTarget.ArchiveFileName = dir_path & "vaxalpr.{#}.log"

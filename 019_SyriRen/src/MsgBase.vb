@@ -167,7 +167,7 @@ Public MustInherit Class MsgBase
         End If
         ' A zero length gives a Nothing image but still goes on to read the reserved length.
         If (num_bytes_image <> 0) Then
-            Dim img_data(num_bytes_image) As Byte
+            Dim img_data(num_bytes_image - 1) As Byte
             Array.Copy(data_source, array_index, img_data, 0, num_bytes_image)
             vx_image = VxImage.vxCreateFromImage(img_data, ts)
         End If

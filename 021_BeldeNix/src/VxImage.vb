@@ -410,67 +410,65 @@ Public Class VxImage
    Public Function AddOverlay(ByVal num_texts As Integer, ByVal text_value As String(), ByVal text_position As Point(), ByVal text_font As Font, ByVal text_forecolor As Color, ByVal text_backcolor As Color, _
                               ByVal image_quality As Integer, ByVal image_output_format As ImageType, _
                               ByVal polygons As List(Of Point()), ByVal polygon_color As Color, ByVal polygon_width As Single) As VxImage
-      Dim bmp As Bitmap = CreateBitmapWrapper()
-      ' Nothing is returned when the type has no bitmap conversion.
-      If bmp Is Nothing Then Return Nothing
-      Dim g As Graphics = Graphics.FromImage(bmp)
-      g.SmoothingMode = SmoothingMode.AntiAlias
+      Using bmp As Bitmap = CreateBitmapWrapper()
+         ' Nothing is returned when the type has no bitmap conversion.
+         If bmp Is Nothing Then Return Nothing
+         Using g As Graphics = Graphics.FromImage(bmp)
+            g.SmoothingMode = SmoothingMode.AntiAlias
 
-      If num_texts > 0 Then
-         Dim foreBrush As New SolidBrush(text_forecolor)
-         Dim backBrush As New SolidBrush(text_backcolor)
+            If num_texts > 0 Then
+               Using foreBrush As New SolidBrush(text_forecolor), _
+                     backBrush As New SolidBrush(text_backcolor)
 
-         Dim maxw As Single = -1 'maximum width of all texts
-         Dim margin As Single = 2 'we put a small margin (in pixels) for the rectangle.
-         ' Only the named Color.Transparent skips the background, because Color equality also
-         ' compares the name. A colour built by FromArgb with alpha 0 still takes the fill
-         ' path.
-         If text_backcolor <> Color.Transparent Then
-            'get maxw
-            For i = 0 To num_texts - 1
-               Dim startPoint As New PointF(text_position(i).X, text_position(i).Y)
-               ' text_value and text_position must each have at least num_texts entries. With a
-               ' background colour set, text_font is measured here before the Nothing check
-               ' below, so it must not be Nothing then.
-               Dim s0 = g.MeasureString(text_value(i), text_font, startPoint, StringFormat.GenericDefault)
-               If s0.Width > maxw Then maxw = s0.Width
-            Next
-         End If
-         For k = 0 To num_texts - 1
-            'write in pixels
-            Dim startPoint As New PointF(text_position(k).X, text_position(k).Y)
-            If text_backcolor <> Color.Transparent Then
-               Dim s = g.MeasureString(text_value(k), text_font, startPoint, StringFormat.GenericDefault)
-               'NOTE: Creates a new rectangle relative to maximum-width
-               Dim az As New RectangleF(startPoint.X - margin, startPoint.Y - margin, maxw + margin + margin, s.Height + margin + margin)
-               g.FillRectangle(backBrush, az)
+                  Dim maxw As Single = -1 'maximum width of all texts
+                  Dim margin As Single = 2 'we put a small margin (in pixels) for the rectangle.
+                  ' Only the named Color.Transparent skips the background, because Color equality also
+                  ' compares the name. A colour built by FromArgb with alpha 0 still takes the fill
+                  ' path.
+                  If text_backcolor <> Color.Transparent Then
+                     'get maxw
+                     For i = 0 To num_texts - 1
+                        Dim startPoint As New PointF(text_position(i).X, text_position(i).Y)
+                        ' text_value and text_position must each have at least num_texts entries. With a
+                        ' background colour set, text_font is measured here before the Nothing check
+                        ' below, so it must not be Nothing then.
+                        Dim s0 = g.MeasureString(text_value(i), text_font, startPoint, StringFormat.GenericDefault)
+                        If s0.Width > maxw Then maxw = s0.Width
+                     Next
+                  End If
+                  For k = 0 To num_texts - 1
+                     'write in pixels
+                     Dim startPoint As New PointF(text_position(k).X, text_position(k).Y)
+                     If text_backcolor <> Color.Transparent Then
+                        Dim s = g.MeasureString(text_value(k), text_font, startPoint, StringFormat.GenericDefault)
+                        'NOTE: Creates a new rectangle relative to maximum-width
+                        Dim az As New RectangleF(startPoint.X - margin, startPoint.Y - margin, maxw + margin + margin, s.Height + margin + margin)
+                        g.FillRectangle(backBrush, az)
+                     End If
+                     g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
+                     If text_font IsNot Nothing Then
+                        g.DrawString(text_value(k), text_font, foreBrush, startPoint)
+                     End If
+                  Next
+               End Using
             End If
-            g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
-            If text_font IsNot Nothing Then
-               g.DrawString(text_value(k), text_font, foreBrush, startPoint)
-            End If
-         Next
-         foreBrush.Dispose()
-         backBrush.Dispose()
-      End If
 
-      'draw lines.
-      If polygons IsNot Nothing Then
-         Dim tp As New Pen(polygon_color, polygon_width)
-         For Each points In polygons
-            If points IsNot Nothing Then
-               g.DrawPolygon(tp, points)
+            'draw lines.
+            If polygons IsNot Nothing Then
+               Using tp As New Pen(polygon_color, polygon_width)
+                  For Each points In polygons
+                     If points IsNot Nothing Then
+                        g.DrawPolygon(tp, points)
+                     End If
+                  Next
+               End Using
             End If
-         Next
-         tp.Dispose()
-      End If
 
-      ' The new image is built before g and bmp are disposed because it reads the bitmap. The
-      ' reserved data of this image is carried over.
-      Dim overlayImage As VxImage = VxImage.vxCreateFromBitmap(bmp, _timeStamp, image_quality, image_output_format, _numBytesReserved, _bytesReserved)
-      g.Dispose()
-      bmp.Dispose()
-      Return overlayImage
+            ' The new image is built before g and bmp are disposed because it reads the bitmap. The
+            ' reserved data of this image is carried over.
+            Return VxImage.vxCreateFromBitmap(bmp, _timeStamp, image_quality, image_output_format, _numBytesReserved, _bytesReserved)
+         End Using
+      End Using
    End Function
 
    Public Function ExtractRGB() As Byte()

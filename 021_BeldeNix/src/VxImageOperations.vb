@@ -235,9 +235,9 @@ Friend Class VxImageOperations
     ''' only as an exception from the stream.
     ''' </summary>
     Public Shared Function Save(ByVal file_name As String, ByVal image_data As Byte()) As Boolean
-        Dim fs As New FileStream(file_name, FileMode.Create)
-        fs.Write(image_data, 0, image_data.Length - 1)
-        fs.Close()
+        Using fs As New FileStream(file_name, FileMode.Create)
+            fs.Write(image_data, 0, image_data.Length - 1)
+        End Using
         Return True
     End Function
 
@@ -417,10 +417,11 @@ Friend Class VxImageOperations
     ''' in the same BGR order.
     ''' </summary>
     Public Shared Function BMP24toRGB(ByVal src_image As Byte()) As Byte()
-        Dim bitmap As Bitmap = ConvertToWindowsImage(src_image)
-        If bitmap Is Nothing = False Then
-            Return BMP24toRGB(bitmap)
-        End If
+        Using bitmap As Bitmap = ConvertToWindowsImage(src_image)
+            If bitmap Is Nothing = False Then
+                Return BMP24toRGB(bitmap)
+            End If
+        End Using
 
         Return Nothing
     End Function

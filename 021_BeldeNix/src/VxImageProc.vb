@@ -68,7 +68,7 @@ Friend Class VxImageProc
 
         Select Case image_type
             Case VxImage.ImageType.VX_GRAY8
-                If img_8bpp Is Nothing = False Then
+                If _img_data Is Nothing = False Then
                     Return New VxImage(_img_data, image_width, image_height, time_stamp, image_type)
                 End If
 
@@ -164,15 +164,15 @@ Friend Class VxImageProc
                  VxImageOperations.VxImageFormat.png
                 ' Only 24bpp and 32bpp-RGB bitmaps are accepted. Indexed, alpha and other pixel
                 ' formats give Nothing.
-                Dim _bmp As Drawing.Bitmap = VxImageOperations.ConvertToWindowsImage(full_image)
-                If (_bmp.PixelFormat = Imaging.PixelFormat.Format24bppRgb) Or
-                        (_bmp.PixelFormat = Imaging.PixelFormat.Format32bppRgb) Then
-                    _result = vxCreateFromBitmap(_bmp, time_stamp,
-                                                 compression_quality, image_type)
-                End If
-                ' Disposing here is fine because BMP24toRGB has already copied the pixels into a
-                ' managed array.
-                _bmp.Dispose()
+                Using _bmp As Drawing.Bitmap = VxImageOperations.ConvertToWindowsImage(full_image)
+                    If (_bmp.PixelFormat = Imaging.PixelFormat.Format24bppRgb) Or
+                            (_bmp.PixelFormat = Imaging.PixelFormat.Format32bppRgb) Then
+                        _result = vxCreateFromBitmap(_bmp, time_stamp,
+                                                     compression_quality, image_type)
+                    End If
+                    ' Disposing at End Using is fine because BMP24toRGB has already copied the pixels
+                    ' into a managed array.
+                End Using
 
             Case VxImageOperations.VxImageFormat.jpeg
                 Dim _image_size As Size = VxImageOperations.GetJpegImageSize(full_image)

@@ -106,6 +106,7 @@ Module AppGlobals
         ' The padding is half the form width minus half the measured caption width.
         Dim totalpad As Double = frm.Width / 2 - g.MeasureString(frm.Text.Trim, frm.Font).Width / 2
         Dim padwidth As Double = g.MeasureString(" ", frm.Font).Width 'width of a space in caption font
+        g.Dispose()
         Dim padstring As String = " "
         Dim locLen As Double = 0.0F
         ' The loop body runs at least once, so at least two spaces are always appended.

@@ -379,6 +379,15 @@ Public Class DisplayTechnicalView
             _view.LabelExtPlatesRead.Text = ""
             _view.LabelResTimeStamp.Text = ""
             _view.LabelResVehicleDirection.Text = ""
+            _view.LabelResMake.Text = ""
+            _view.LabelResModel.Text = ""
+            _view.LabelResVehicleColor.Text = ""
+            _view.LabelResPlateMinimalist.Text = ""
+            _view.LabelResMakeMinimalist.Text = ""
+            _view.LabelResModelMinimalist.Text = ""
+            _view.LabelResVehicleColorMinimalist.Text = ""
+            _view.LabelResVehicleDirectionMinimalist.Text = ""
+            _view.LabelResSpeedMinimalist.Text = ""
 
             _view.PBAlprImage.Image = Nothing
             _view.PBIsolatedPlate.Image = Nothing

@@ -152,7 +152,6 @@ Public Class FormConfig
                     ' After removal the last remaining group is selected, or -1 when none remain.
                     CBGroupsId.SelectedIndex = .Count - 1
                 End If
-                CBGroupsId.SelectedIndex = .Count - 1
             End With
             UpdateViewAlprFiles()
             UpdateViewSelectedGroup()
@@ -300,6 +299,6 @@ Public Class FormConfig
     End Sub
 
     Private Sub LBConfigurationFiles_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LBConfigurationFiles.SelectedIndexChanged
-
+        UpdateButtonsAvailability()
     End Sub
 End Class

@@ -12,6 +12,8 @@ Friend Class Chrono
         If QueryPerformanceFrequency(_chronoFrequency) <> 0 Then
             System.Threading.Thread.Sleep(0)
             QueryPerformanceCounter(_startTime)
+        Else
+            _startTime = GetTime()
         End If
     End Sub
 
@@ -23,7 +25,7 @@ Friend Class Chrono
             ' example, 3,000,000 ticks at 10,000,000 per second give 300.
             Return CULng(1000.0 * (currentTime - _startTime) / _chronoFrequency)
         Else
-            Return CULng(GetTime())
+            Return CULng(GetTime() - _startTime)
         End If
     End Function
 

@@ -100,7 +100,7 @@ Public Class ConfigDoc
 
         _video.Clear()
         For Each m In obj._video
-            _video.Add(m)
+            _video.Add(New VideoDoc(m))
         Next
 
         _vRoi.Clear()

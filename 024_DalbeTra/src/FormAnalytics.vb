@@ -65,7 +65,7 @@ Public Class FormAnalytics
         _analytics.EnableVehicleSpeedCalculation = CBEnableSpeed.Checked
         '-------------------------------------------------------------------------
         ' Validate calibration values
-        Dim input As String = Trim(TBiSpeedCalibration.Text.Replace(vbCrLf, ""))
+        Dim input As String = Trim(TBiSpeedCalibration.Text.Replace(vbCrLf, " "))
         Dim values(AnalyticsDoc.ISPEED_CALIBRATION_PARAMS - 1) As Double
         Dim k As Integer = 0
         Dim tokens() As String = System.Text.RegularExpressions.Regex.Split(input, "\s+\s*")

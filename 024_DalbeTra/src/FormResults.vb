@@ -132,9 +132,10 @@ Public Class FormResults
     End Sub
 
     Private Sub ButtonDirectory_Click(sender As Object, e As EventArgs) Handles ButtonDirectory.Click
-        Dim fd As New FolderBrowserDialog()
-        If fd.ShowDialog() = DialogResult.OK Then
-            TBOutputDir.Text = fd.SelectedPath
-        End If
+        Using fd As New FolderBrowserDialog()
+            If fd.ShowDialog() = DialogResult.OK Then
+                TBOutputDir.Text = fd.SelectedPath
+            End If
+        End Using
     End Sub
 End Class

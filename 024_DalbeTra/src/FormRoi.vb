@@ -573,6 +573,8 @@ Public Class FormRoi
             UpdateButtonsAndLabels()
         End If
 
+        form.Dispose()
+
     End Sub
     '--------------------------------------------------------
     Private Sub ButtonMovePoints_Click(sender As Object, e As EventArgs) Handles ButtonMovePoints.Click
@@ -654,7 +656,9 @@ Public Class FormRoi
 
         g.DrawImage(bmp, New Rectangle(Point.Empty, new_bmp.Size))
 
+        Dim old_bmp As Image = PBImageRoi.BackgroundImage
         PBImageRoi.BackgroundImage = new_bmp
+        If old_bmp IsNot Nothing Then old_bmp.Dispose()
         PBImageRoi.Width = new_bmp.Width
         PBImageRoi.Height = new_bmp.Height
 
@@ -722,6 +726,7 @@ Public Class FormRoi
     Private Sub ButtonRoiColors_Click(sender As Object, e As EventArgs) Handles ButtonRoiColors.Click
         Dim form As FormRoiColors = New FormRoiColors()
         form.ShowDialog(Me)
+        form.Dispose()
         ' Rebuilds the picture so the ROIs repaint in the new colours.
         DoZoom()
     End Sub

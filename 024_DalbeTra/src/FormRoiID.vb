@@ -35,7 +35,7 @@ Public Class FormRoiID
             MsgBox("Region of Interest ID should be a positive number", MsgBoxStyle.Exclamation)
             Return
         Else
-            If CInt(new_roi_id) <= 0 Then
+            If CDbl(new_roi_id) > Integer.MaxValue OrElse CDbl(new_roi_id) < Integer.MinValue OrElse CInt(new_roi_id) <= 0 Then
                 MsgBox("Region of Interest ID should be a positive number", MsgBoxStyle.Exclamation)
                 Return
             End If

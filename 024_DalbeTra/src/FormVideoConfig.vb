@@ -244,7 +244,7 @@ Public Class FormVideoConfig
 
         ' Save previous form data if necessary
         If Not VideoFormToDoc(_videoLocal(_prevSelectedIndex)) Then
-            _bCheckParams = False
+            _bCheckParams = (CBVideoContext.SelectedIndex = _prevSelectedIndex)
             CBVideoContext.SelectedIndex = _prevSelectedIndex
         End If
 
@@ -273,7 +273,7 @@ Public Class FormVideoConfig
                     ButtonPlayPauseVideo.Image = My.Resources.Play_32x32
                     _videoPlayStatus = VideoPlayStatus.VIDEO_PAUSE
                     ' The paused frame is kept so Restore can undo any zooms made on it.
-                    _originalFrame = New VxImage(_imageFrame)
+                    If _imageFrame IsNot Nothing Then _originalFrame = New VxImage(_imageFrame) Else _originalFrame = Nothing
                 Else
                     ButtonPlayPauseVideo.Image = My.Resources.Pause_32x32
                     _videoPlayStatus = VideoPlayStatus.VIDEO_PLAY
@@ -341,7 +341,9 @@ Public Class FormVideoConfig
                     ' frame for zooming and bands.
                     _imageFrame = _video.LastFrame
                     If _imageFrame IsNot Nothing Then
+                        Dim oldImage As Image = PBVideoLive.Image
                         PBVideoLive.Image = _imageFrame.CreateBitmapWrapper()
+                        If oldImage IsNot Nothing Then oldImage.Dispose()
 
                         ' Throttles the label so it is not rewritten on every tick.
                         If (preview_fps.GetTime() - _tPrevFrame > TIMEOUT_UPDATE_LABELS) Then
@@ -439,6 +441,8 @@ Public Class FormVideoConfig
                 ' the user can try again.
                 If (_zoomRectangle.Width < 50) Or (_zoomRectangle.Height < 20) Then
                     MsgBox("Invalid zoom selection", vbExclamation)
+                    ResetZoom()
+                    DisplayZoomSelectionInfo()
                 Else
                     calculate_zoom_rectangle(e.X, e.Y)
                     ' Crop first, then clear the selection and return to band mode.
@@ -626,6 +630,7 @@ Public Class FormVideoConfig
 
     Private Sub ButtonRestoreZoom_Click(sender As Object, e As EventArgs) Handles ButtonRestoreZoom.Click
         ' Zooming never reassigns _originalFrame, so Restore can be repeated.
+        If _originalFrame Is Nothing Then Return
         _imageFrame = New VxImage(_originalFrame)
         PBVideoLive.Image = _imageFrame.CreateBitmapWrapper()
 

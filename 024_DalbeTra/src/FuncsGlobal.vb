@@ -54,7 +54,7 @@ Module FuncsGlobal
     ''' <returns>converted double to string</returns>
     Public Function DoubleToString(ByVal value As Double, ByVal num_decimals As Integer) As String
 
-        Dim s_formats As String() = New String() {"N0", "N1", "N2", "N3", "N4", "N5", "N6", "N7", "N8", "N9", "N10", "N11", "N12"}
+        Dim s_formats As String() = New String() {"F0", "F1", "F2", "F3", "F4", "F5", "F6", "F7", "F8", "F9", "F10", "F11", "F12"}
 
         ' Clamped to 0..12 so it indexes s_formats.
         If num_decimals < 0 Then
@@ -88,9 +88,15 @@ Module FuncsGlobal
             proc_integer_value = False
         Else
             ' IsNumeric also accepts fractional text, which the conversion rounds, so "2.6"
-            ' becomes 3; text outside the Integer range throws. value is written before the range
-            ' check, so the caller gets it even when False is returned.
-            value = CType(str_value, Integer)
+            ' becomes 3; text outside the Integer range is reported as an invalid value. value is
+            ' written before the range check, so the caller gets it even when False is returned.
+            Try
+                value = CType(str_value, Integer)
+            Catch ex As OverflowException
+                MsgBox(str_field + ": invalid value" _
+                       , MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly)
+                Return False
+            End Try
             ' Both limits are inclusive.
             If value < min_value Or value > max_value Then
                 MsgBox(str_field + ": invalid value" _

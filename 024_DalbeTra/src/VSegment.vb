@@ -82,7 +82,7 @@ Public Class VSegment
             Else
                 Return IntersectionType.IT_NO_INTERSECTION
             End If
-        ElseIf Math.Abs(numua) < EPSILONMF Or Math.Abs(numub) < EPSILONMF Then
+        ElseIf Math.Abs(numua) <= EPSILONMF Or Math.Abs(numub) <= EPSILONMF Then
             b0a1 = a1.Equals(b1)
             b0a2 = a2.Equals(b1)
             b1a1 = a1.Equals(b2)

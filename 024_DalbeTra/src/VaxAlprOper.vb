@@ -221,6 +221,7 @@ Friend Class VaxAlprOper
         Throw New Exception("Error code: " & id_ocr.ToString())
       End If
     Catch e As Exception
+      If id_ocr >= 0 Then _engine.shutdown(id_ocr)
       ' Every failure reaches the caller as a plain Exception carrying only the message text.
       Throw New Exception(e.Message)
     End Try

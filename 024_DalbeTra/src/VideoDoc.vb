@@ -28,7 +28,6 @@ Public Class VideoDoc
     _password = ""
     _res_x = 640
     _res_y = 480
-    ' VideoLoop divides by this value, so it must stay at least 1.
     _fps = 10
     _stream_protocol = EnumStreamProtocol.STREAM_RTSP
     _codec_channel = 1

@@ -83,8 +83,8 @@ Public Class VideoLoop
 
     _eventCheckStatus.Set()
     ' Sleeps half a frame period. Example: 10 fps gives 1000 \ 10 \ 2 = 50 ms, and 30 fps gives 16
-    ' ms. VideoFPS 0 throws DivideByZeroException on this thread.
-    idx = 1000 \ _ptr_video.VideoFPS \ 2
+    ' ms. A VideoFPS below 1 (unset) is taken as 1, so the loop still sleeps between frames.
+    idx = 1000 \ Math.Max(1, _ptr_video.VideoFPS) \ 2
     While _b_runnning
       Try
         Dim img As VxImage = vsys.GetVideoSource?.GetFrame()

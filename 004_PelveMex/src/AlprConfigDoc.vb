@@ -949,138 +949,140 @@ Public Class AlprConfigDoc
         Dim wnewParam As String = Nothing
 
         file = New StreamReader(_alprConfigFile)
-        wnewParam = file.ReadLine()
-
-        Dim bPrevResultParsingInSection As Boolean = False
-        While wnewParam IsNot Nothing
-            bPrevResultParsingInSection = ParsingInsideSection(wnewParam, bPrevResultParsingInSection)
-
-            If Not bPrevResultParsingInSection Then
-                If parseFileLine(wnewParam, tagstr, valuestr) Then
-                    ' Array.IndexOf is case-sensitive, so a tag is counted only when its case
-                    ' matches _tagNames exactly.
-                    If Array.IndexOf(_tagNames, tagstr) <> -1 Then
-                        _paramsCounter(tagstr) = CInt(_paramsCounter(tagstr)) + 1
-                    End If
-                End If
-            End If
+        Try
             wnewParam = file.ReadLine()
 
-        End While
+            Dim bPrevResultParsingInSection As Boolean = False
+            While wnewParam IsNot Nothing
+                bPrevResultParsingInSection = ParsingInsideSection(wnewParam, bPrevResultParsingInSection)
 
-        ' A count of 0 is an error only for _mandatoryTags. A count above 1 is always an error.
-        ' Hashtable order is unspecified, so when several tags fail, which one is reported can
-        ' vary.
-        For Each counter As DictionaryEntry In _paramsCounter
-            Select Case CInt(counter.Value)
-                Case 1
-                Case 0
-                    If _mandatoryTags.Contains(counter.Key.ToString()) Then
-                        _error_code = "Missing parameter found in configuration file: " + counter.Key.ToString()
+                If Not bPrevResultParsingInSection Then
+                    If parseFileLine(wnewParam, tagstr, valuestr) Then
+                        ' Array.IndexOf is case-sensitive, so a tag is counted only when its case
+                        ' matches _tagNames exactly.
+                        If Array.IndexOf(_tagNames, tagstr) <> -1 Then
+                            _paramsCounter(tagstr) = CInt(_paramsCounter(tagstr)) + 1
+                        End If
+                    End If
+                End If
+                wnewParam = file.ReadLine()
+
+            End While
+
+            ' A count of 0 is an error only for _mandatoryTags. A count above 1 is always an error.
+            ' Hashtable order is unspecified, so when several tags fail, which one is reported can
+            ' vary.
+            For Each counter As DictionaryEntry In _paramsCounter
+                Select Case CInt(counter.Value)
+                    Case 1
+                    Case 0
+                        If _mandatoryTags.Contains(counter.Key.ToString()) Then
+                            _error_code = "Missing parameter found in configuration file: " + counter.Key.ToString()
+                            Return False
+                        End If
+                    Case Else
+                        _error_code = "Duplicated parameter found in configuration file: " + counter.Key.ToString()
+                        Return False
+                End Select
+            Next
+
+            ' StreamReader reads ahead into its own buffer, so rewinding the base stream is not
+            ' enough. DiscardBufferedData drops what the first pass left in that buffer, so the second
+            ' pass really starts again at the first line.
+            file.BaseStream.Seek(0, SeekOrigin.Begin)
+            file.DiscardBufferedData()
+
+            ' Rellegim ara
+            wnewParam = file.ReadLine
+            While wnewParam IsNot Nothing
+                If bROIParsing Then
+                    Dim x As Int32 = 0
+                    Dim y As Int32 = 0
+                    If Me.ParseRoiLine(wnewParam, x, y) Then
+                        ' Points go to the most recently opened ROI. npointsROIs(0) counts the begin
+                        ' tags seen so far, so count - 1 is the index of the PointsList added when
+                        ' that tag was read.
+                        _roiList(npointsROIs(0) - 1).Add(New System.Drawing.Point(x, y))
+                    Else
+                        _error_code = "Invalid ROI coordinates"
                         Return False
                     End If
-                Case Else
-                    _error_code = "Duplicated parameter found in configuration file: " + counter.Key.ToString()
-                    Return False
-            End Select
-        Next
+                ElseIf bCountriesParsing Then
+                    ' Names for which GetCountry returns Nothing are skipped without any error.
+                    Dim pais As String = Trim(wnewParam)
+                    Dim country = _countries.GetCountry(pais)
 
-        ' StreamReader reads ahead into its own buffer, so rewinding the base stream is not
-        ' enough. DiscardBufferedData drops what the first pass left in that buffer, so the second
-        ' pass really starts again at the first line.
-        file.BaseStream.Seek(0, SeekOrigin.Begin)
-        file.DiscardBufferedData()
+                    If country IsNot Nothing Then
+                        _alprCountries.Add(country)
+                    End If
+                ElseIf bStatesUSAParsing Then
+                    Dim stateUSA As String = Trim(wnewParam)
 
-        ' Rellegim ara
-        wnewParam = file.ReadLine
-        While wnewParam IsNot Nothing
-            If bROIParsing Then
-                Dim x As Int32 = 0
-                Dim y As Int32 = 0
-                If Me.ParseRoiLine(wnewParam, x, y) Then
-                    ' Points go to the most recently opened ROI. npointsROIs(0) counts the begin
-                    ' tags seen so far, so count - 1 is the index of the PointsList added when
-                    ' that tag was read.
-                    _roiList(npointsROIs(0) - 1).Add(New System.Drawing.Point(x, y))
-                Else
-                    _error_code = "Invalid ROI coordinates"
-                    Return False
+                    ' State lines are only trimmed and are added without validation.
+                    _alprStatesUSA.Add(stateUSA)
+
+                ElseIf Not bUserTagParsing Then
+                    If Me.parseFileLine(wnewParam, tagstr, valuestr) Then
+                        ' Any "tag: value" line outside a section is stored, including tags missing
+                        ' from _tagNames. Such tags are never counted, so a repeated one is not
+                        ' reported and the last occurrence wins. Keys are case-sensitive, so
+                        ' "instanceid: 3" is stored but never read.
+                        _params(tagstr) = valuestr
+                    End If
                 End If
-            ElseIf bCountriesParsing Then
-                ' Names for which GetCountry returns Nothing are skipped without any error.
-                Dim pais As String = Trim(wnewParam)
-                Dim country = _countries.GetCountry(pais)
 
-                If country IsNot Nothing Then
-                    _alprCountries.Add(country)
+                Dim lowerStr As String = wnewParam.ToLower()
+                ' corregeix bug FER-1389
+                If lowerStr.Contains(_roiTag(0).ToLower()) Then
+                    npointsROIs(0) += 1
+                    Dim roi_id As Int32 = npointsROIs(0)
+                    Int32.TryParse(lowerStr.Replace(_roiTag(0).ToLower(), ""), roi_id)
+
+                    If _roiList.Any(Function(roi) roi.Id = roi_id) Then
+                        _error_code = String.Format("Duplicated ROI ID {0}", roi_id)
+                        Return False
+                    End If
+                    ' NOTA: Xapussa lletjarota
+                    _roiList.Add(New PointsList())
+                    _roiList.Last().Id = roi_id
                 End If
-            ElseIf bStatesUSAParsing Then
-                Dim stateUSA As String = Trim(wnewParam)
-
-                ' State lines are only trimmed and are added without validation.
-                _alprStatesUSA.Add(stateUSA)
-
-            ElseIf Not bUserTagParsing Then
-                If Me.parseFileLine(wnewParam, tagstr, valuestr) Then
-                    ' Any "tag: value" line outside a section is stored, including tags missing
-                    ' from _tagNames. Such tags are never counted, so a repeated one is not
-                    ' reported and the last occurrence wins. Keys are case-sensitive, so
-                    ' "instanceid: 3" is stored but never read.
-                    _params(tagstr) = valuestr
+                If lowerStr.Equals(_roiTag(1).ToLower()) Then
+                    npointsROIs(1) += 1
                 End If
-            End If
 
-            Dim lowerStr As String = wnewParam.ToLower()
-            ' corregeix bug FER-1389
-            If lowerStr.Contains(_roiTag(0).ToLower()) Then
-                npointsROIs(0) += 1
-                Dim roi_id As Int32 = npointsROIs(0)
-                Int32.TryParse(lowerStr.Replace(_roiTag(0).ToLower(), ""), roi_id)
+                ' The flags are raised only after the current line has been handled, so a begin tag
+                ' line is never treated as section content.
+                bROIParsing = bROIParsing Or wnewParam.ToLower().Contains(_roiTag(0).ToLower())
+                bCountriesParsing = bCountriesParsing Or wnewParam.ToLower().Equals(_countryTag(0).ToLower())
+                bStatesUSAParsing = bStatesUSAParsing Or wnewParam.ToLower().Equals(_usStateTag(0).ToLower())
+                bUserTagParsing = bUserTagParsing Or wnewParam.ToLower().Equals(_userTag(0).ToLower())
 
-                If _roiList.Any(Function(roi) roi.Id = roi_id) Then
-                    _error_code = String.Format("Duplicated ROI ID {0}", roi_id)
+                wnewParam = file.ReadLine()
+                If wnewParam Is Nothing AndAlso (bROIParsing Or bCountriesParsing Or bStatesUSAParsing Or bUserTagParsing) Then
+                    _error_code = "Error in configuration file: section not closed"
                     Return False
                 End If
-                ' NOTA: Xapussa lletjarota
-                _roiList.Add(New PointsList())
-                _roiList.Last().Id = roi_id
-            End If
-            If lowerStr.Equals(_roiTag(1).ToLower()) Then
-                npointsROIs(1) += 1
-            End If
 
-            ' The flags are raised only after the current line has been handled, so a begin tag
-            ' line is never treated as section content.
-            bROIParsing = bROIParsing Or wnewParam.ToLower().Contains(_roiTag(0).ToLower())
-            bCountriesParsing = bCountriesParsing Or wnewParam.ToLower().Equals(_countryTag(0).ToLower())
-            bStatesUSAParsing = bStatesUSAParsing Or wnewParam.ToLower().Equals(_usStateTag(0).ToLower())
-            bUserTagParsing = bUserTagParsing Or wnewParam.ToLower().Equals(_userTag(0).ToLower())
-
-            wnewParam = file.ReadLine()
-            If wnewParam Is Nothing AndAlso (bROIParsing Or bCountriesParsing Or bStatesUSAParsing Or bUserTagParsing) Then
-                file.Close()
-                _error_code = "Error in configuration file: section not closed"
-                Return False
-            End If
-
-            ' The section is closed by looking at the next line before it is processed, so an end
-            ' tag line is never treated as content either.
-            If bROIParsing Then
-                bROIParsing = Not wnewParam.ToLower().Equals(_roiTag(1).ToLower())
-            End If
-            If bCountriesParsing Then
-                bCountriesParsing = Not wnewParam.ToLower().Equals(_countryTag(1).ToLower())
-            End If
-            If bStatesUSAParsing Then
-                bStatesUSAParsing = Not wnewParam.ToLower().Equals(_usStateTag(1).ToLower())
-            End If
-            If bUserTagParsing Then
-                ' The user section end is matched with EndsWith, unlike the other end tags, which
-                ' must equal the whole line.
-                bUserTagParsing = Not wnewParam.ToLower().EndsWith(_userTag(1).ToLower())
-            End If
-        End While
-        file.Close()
+                ' The section is closed by looking at the next line before it is processed, so an end
+                ' tag line is never treated as content either.
+                If bROIParsing Then
+                    bROIParsing = Not wnewParam.ToLower().Equals(_roiTag(1).ToLower())
+                End If
+                If bCountriesParsing Then
+                    bCountriesParsing = Not wnewParam.ToLower().Equals(_countryTag(1).ToLower())
+                End If
+                If bStatesUSAParsing Then
+                    bStatesUSAParsing = Not wnewParam.ToLower().Equals(_usStateTag(1).ToLower())
+                End If
+                If bUserTagParsing Then
+                    ' The user section end is matched with EndsWith, unlike the other end tags, which
+                    ' must equal the whole line.
+                    bUserTagParsing = Not wnewParam.ToLower().EndsWith(_userTag(1).ToLower())
+                End If
+            End While
+        Finally
+            file.Close()
+        End Try
 
         ' npointsROIs(0) counts begin tags and npointsROIs(1) counts end tags. A begin tag without
         ' a matching end tag fails the load.

@@ -320,6 +320,7 @@ Friend Class VaxAlprOper
             End If
 
         Catch exc As Exception
+            If alpr_id >= 0 Then Me._engine.shutdown(alpr_id)
             ' Every failure in this method surfaces as VaxAlprException code 5 carrying the
             ' inner message, including a negative instance id or iSpeed error.
             Throw New VaxAlprException(5, exc.Message)

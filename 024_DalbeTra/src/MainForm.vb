@@ -230,7 +230,9 @@ Public Class MainForm
                 ' the same frame is never sent to the OCR twice.
                 If (img?.GetTimeStamp > _tLastFrame) Then
                     _tLastFrame = img.GetTimeStamp
+                    Dim oldImage As Image = PBVideo.Image
                     PBVideo.Image = img.CreateBitmapWrapper
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
 
                     ' RunOCR
                     If _ocr.IsInitialized Then

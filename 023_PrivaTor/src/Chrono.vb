@@ -13,11 +13,9 @@ Class Chrono
 
         ' Without a performance counter the frequency stays 0, and GetElapsedTime falls back to
         ' the clock.
-        If QueryPerformanceFrequency(Me._chronoFrequency) Then
+        QueryPerformanceFrequency(Me._chronoFrequency)
 
-            Me.CheckTime()
-
-        End If
+        Me.CheckTime()
 
     End Sub
 
@@ -25,7 +23,11 @@ Class Chrono
 
         Thread.Sleep(0)
 
-        QueryPerformanceCounter(Me._startTime)
+        If Me._chronoFrequency = 0 Then
+            Me._startTime = GetTime()
+        Else
+            QueryPerformanceCounter(Me._startTime)
+        End If
     End Sub
 
 
@@ -33,8 +35,7 @@ Class Chrono
 
         If Me._chronoFrequency = 0 Then
 
-            ' Here the result is the current time in milliseconds, not a duration since CheckTime.
-            Return GetTime()
+            Return CULng(GetTime() - Me._startTime)
 
         End If
 

@@ -67,6 +67,17 @@ Public Class MessageTests
     End Sub
 
     <Fact>
+    Public Sub PlateWhoseCountDiffersFromItsTextRoundTrips()
+        Dim plate = SamplePlate()
+        plate.NumCharacters = 3
+        Dim p = DirectCast(RoundTrip(New MsgPlate(7, plate)), MsgPlate).ToAlprPlate()
+        Assert.Equal(WidePlate, p.PlateNumber)
+        Assert.Equal("CHN", p.PlateCountry)
+        Assert.Equal({10, 20, 110, 60}, p.PlatePosition)
+        Assert.Equal(87.5, p.VehicleSpeed)
+    End Sub
+
+    <Fact>
     Public Sub RunnerRecordWithShortBoxEncodes()
         ' The runner's record for a signaled read without a plate has a one-element box.
         Dim none As New AlprPlate(1) With {.PlateNumber = "NONE", .NumCharacters = 4, .PlateCountry = "UNK", .PlatePosition = {5}}
@@ -87,9 +98,11 @@ Public Class MessageTests
         Assert.IsType(Of MsgCode)(code)
         Assert.Equal(TypeNetMessage.MSGIN_STOP_ENGINE, code.GetMessageType)
 
-        Dim frame = DirectCast(RoundTrip(New MsgFrame(TypeNetMessage.MSGOUT_REQ_FRAME, Image(42))), MsgFrame)
+        Dim sent = Image(42)
+        Dim frame = DirectCast(RoundTrip(New MsgFrame(TypeNetMessage.MSGOUT_REQ_FRAME, sent)), MsgFrame)
         Assert.Equal(42L, frame.FrameImage.GetTimeStamp)
         Assert.Equal(64, frame.FrameImage.Width)
+        Assert.Equal(sent.GetImageBytes, frame.FrameImage.GetImageBytes)
 
         Dim get_frame = DirectCast(RoundTrip(New MsgGetFrame(123456789012L, True)), MsgGetFrame)
         Assert.Equal(123456789012L, get_frame.GetTimeStamp)

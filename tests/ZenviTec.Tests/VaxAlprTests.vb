@@ -158,6 +158,24 @@ Public Class VaxAlprTests
         Assert.Equal(CInt(EnumCode.INVALID_PARAMETER), _alpr.Initialize(config, Nothing))
         Assert.False(_alpr.IsOn())
         File.Delete(config)
+
+        config = WriteConfig("AnalyticsComplexity: 2, 2, 2")
+        Assert.Equal(CInt(EnumCode.INVALID_PARAMETER), _alpr.Initialize(config, Nothing))
+        Assert.False(_alpr.IsOn())
+        File.Delete(config)
+    End Sub
+
+    <Fact>
+    Public Sub ARoiTouchingTheImageEdgeKeepsItsType()
+        Dim config = WriteConfig("TypeROI: 1", "BeginROI", "0, 0", "100, 0", "100, 50", "EndROI")
+        Try
+            Dim cfg As New AlprConfigDoc()
+            cfg.Load(config)
+            Assert.Equal(AlprConfigDoc.EnumTypeROI.ROI_ALPR, cfg.TypeROI)
+            Assert.Equal({0, 0, 101, 51}, {cfg.NLeft, cfg.Ntop, cfg.NWidth, cfg.NHeight})
+        Finally
+            File.Delete(config)
+        End Try
     End Sub
 
 End Class

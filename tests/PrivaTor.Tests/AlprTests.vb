@@ -46,6 +46,7 @@ Public Class AlprTests
                     Ui.Click(form, "ButtonNextGroup_Click")
                     Assert.All(runners, Sub(r) Assert.True(r.WaitForExit(15000)))
                     Assert.Equal("South", Program.Text(form, "LabelExtCamerasGroupTitle"))
+                    Assert.Equal({"", ""}, {Program.Text(form, "LabelResPlateNumber"), Program.Text(form, "LabelResPlateMinimalist")})
                     Assert.Equal({"other"}, leds.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                     Assert.EndsWith("Cannot start OCR Runner from file other.txt. Error: ERROR_MAX_INSTANCES", Program.Text(form, "LabelStatus"))
                 Finally

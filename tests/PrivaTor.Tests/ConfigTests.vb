@@ -68,6 +68,20 @@ Public Class ConfigTests
     End Sub
 
     <Fact>
+    Public Sub AnsweringNoKeepsTheGroupAndItsSelection()
+        Dim north = Program.Runner("north", 1, 9000), south = Program.Runner("south", 2, 9000)
+        Using dialogs As New Dialogs(DialogResult.No), form = Program.Start(Program.Config()), config As New FormConfig()
+            config.Initialize(Program.Config({"North", north}, {"South", south}))
+            config.Show()
+            Dim groups = CType(Ui.Get(config, "CBGroupsId"), ComboBox)
+            groups.SelectedIndex = 0
+            Ui.Click(config, "ButtonRemoveGroup_Click")
+            Assert.Equal({"Are you sure you want to remove this group?"}, dialogs.Messages)
+            Assert.Equal(New Object() {2, 0}, {groups.Items.Count, groups.SelectedIndex})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheSetupButtonStartsDalbeTraOnTheAlprFileOfTheSelectedFile()
         Dim file = Program.Runner("setup", 3, 9000)
         Dim setup = Path.ChangeExtension(file, ".alpr")
@@ -78,6 +92,10 @@ Public Class ConfigTests
             config.Initialize(New AppConfig())
             config.Show()
             Ui.Click(config, "ButtonAddFiles_Click")
+            Dim files = CType(Ui.Get(config, "LBConfigurationFiles"), ListBox)
+            files.ClearSelected()
+            Assert.False(CType(Ui.Get(config, "ButtonLite"), Button).Enabled)
+            files.SelectedIndex = 0
             Ui.Click(config, "ButtonLite_Click")
             Assert.Equal({"DalbeTra configuration file not found: " & setup}, dialogs.Messages)
             IO.File.WriteAllBytes(setup, {})

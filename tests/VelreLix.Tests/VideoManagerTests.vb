@@ -125,7 +125,7 @@ Public Class VideoManagerTests
         Dim gone = VideoManager.CreateVideoDataObject(EnumSourceType.CAMERA_SONY, "", "", "127.0.0.1", 10, 640, 480, silent, "", "", EnumStreamProtocol.STREAM_MJPEG, 0, True)
         Dim manager As New VideoManager()
         Assert.Equal(VideoManager.tVideoStatus.VIDEO_DISCONNECTED, manager.InitializeVideoSubSystem(gone, False))
-        manager.ShutdownVideoSubSystem()
+        Assert.True(manager.ShutdownVideoSubSystem())
     End Sub
 
 End Class

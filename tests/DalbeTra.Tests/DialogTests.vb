@@ -63,7 +63,9 @@ Public Class DialogTests
             Assert.Equal({True, False}, {Enabled(form, "TBCameraIP"), Enabled(form, "TBVideoFileName")})
             Ui.Type(form, "TBPortNumber", "70000")
             Ui.Click(form, "ButtonOk_Click")
-            Assert.Equal({"Port Number: invalid value"}, dialogs.Messages)
+            Ui.Type(form, "TBPortNumber", "99999999999")
+            Ui.Click(form, "ButtonOk_Click")
+            Assert.Equal({"Port Number: invalid value", "Port Number: invalid value"}, dialogs.Messages)
             Ui.Type(form, "TBPortNumber", "8080")
             Ui.Click(form, "ButtonOk_Click")
             Assert.Equal(DialogResult.OK, form.DialogResult)
@@ -71,6 +73,22 @@ Public Class DialogTests
 
             CType(Ui.Get(form, "CBVideoSource"), ComboBox).SelectedItem = VideoSourceData.VideoSourceDescriptors.First(Function(d) d.SourceType = EnumSourceType.VIDEO_FILE)
             Assert.Equal({False, True}, {Enabled(form, "TBCameraIP"), Enabled(form, "TBVideoFileName")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VideoSetupOpenedOnAnInvalidAlprEntryStillSwitchesContexts()
+        Dim sources = Program.FullSetup().VideoSources
+        sources(0).CameraPortNumber = 0
+        Using dialogs As New Dialogs(), form As New FormVideoConfig()
+            form.Initialize(sources)
+            Ui.Click(form, "FormVideoConfig_Load")
+            Ui.Click(form, "FormVideoConfig_Shown")
+            Assert.Equal({"Port Number: invalid value"}, dialogs.Messages)
+            Ui.Type(form, "TBPortNumber", "8080")
+            CType(Ui.Get(form, "CBVideoContext"), ComboBox).SelectedIndex = 1
+            Assert.Equal("/tmp/scene.mkv", CType(Ui.Get(form, "TBVideoFileName"), Control).Text)
+            Assert.Equal(8080, form.GetVideoSources(0).CameraPortNumber)
         End Using
     End Sub
 

@@ -62,9 +62,19 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub ACloneHasItsOwnVideoSources()
+        Dim config = Program.FullSetup()
+        Dim copy = CType(config.Clone(), ConfigDoc)
+        copy.AlprVideoSource.VideoFPS = 25
+        Assert.Equal(12, config.AlprVideoSource.VideoFPS)
+    End Sub
+
+    <Fact>
     Public Sub SavingExportsTheRunnerFileAndTheNotificationTargets()
         Dim config = Program.FullSetup()
         config.ConfigFileName = Program.TempFile("export.alpr")
+        ' Values from a thousand up are written without group separators.
+        config.VideoAnalytics.SpeedCalibrationValues(29) = 1234.5
         Dim export = Path.ChangeExtension(config.ConfigFileName, ".txt")
         Using dialogs As New Dialogs(DialogResult.Yes), form = Program.Start()
             Ui.Set(form, "_config", config)

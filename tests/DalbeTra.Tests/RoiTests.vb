@@ -54,14 +54,24 @@ Public Class RoiTests
         Dim rois As New RoiCollection() From {New Roi() With {.RoiID = "1"}, New Roi() With {.RoiID = "2"}}
         Using dialogs As New Dialogs(), form As New FormRoiID()
             form.Initialize(rois, rois(1))
-            For Each id In {"", "0", "1", "5"}
+            For Each id In {"", "0", "99999999999", "1", "5"}
                 Ui.Type(form, "TBRoiID", id)
                 Ui.Click(form, "ButtonOk_Click")
             Next
             Assert.Equal({"Region of Interest ID should be numeric greater than zero", "Region of Interest ID should be a positive number",
-                          "Region of Interest ID cannot be duplicated"}, dialogs.Messages)
+                          "Region of Interest ID should be a positive number", "Region of Interest ID cannot be duplicated"}, dialogs.Messages)
             Assert.Equal(DialogResult.OK, form.DialogResult)
             Assert.Equal({"1", "5"}, rois.Select(Function(r) r.RoiID))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CollinearSegmentsOverlapOrMeetAndOnlyDistinctLinesAreParallel()
+        Dim cut = Function(a1 As Point, a2 As Point, b1 As Point, b2 As Point)
+                      Return VSegment.segmentIntersection(New VPoint(a1), New VPoint(a2), New VPoint(b1), New VPoint(b2), New VPoint())
+                  End Function
+        Assert.Equal(VSegment.IntersectionType.IT_OVERLAP, cut(New Point(0, 0), New Point(10, 0), New Point(10, 0), New Point(0, 0)))
+        Assert.Equal(VSegment.IntersectionType.IT_CORNER_INTERSECTION, cut(New Point(0, 0), New Point(10, 0), New Point(10, 0), New Point(20, 0)))
+        Assert.Equal(VSegment.IntersectionType.IT_PARALLEL, cut(New Point(0, 0), New Point(10, 0), New Point(0, 5), New Point(10, 5)))
     End Sub
 End Class

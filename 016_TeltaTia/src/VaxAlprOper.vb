@@ -37,12 +37,12 @@ Friend Class VaxAlprOper
             ' the engine when creating the free-flow instance.
             Me._fnt_callback = AddressOf OnNewPlateDelegate
             Me._ocrAsyncID = init_ocr(obj_config, False)
-            res = (Me._ocrAsyncID > 0)
+            res = (Me._ocrAsyncID >= 0)
         End If
 
         If (Me._engine_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_SIGNALED) Or (Me._engine_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_BOTH) Then
             Me._ocrSyncID = init_ocr(obj_config, True)
-            res = (Me._ocrSyncID > 0)
+            res = (Me._ocrSyncID >= 0)
         End If
 
         Return res
@@ -320,6 +320,7 @@ Friend Class VaxAlprOper
             End If
 
         Catch exc As Exception
+            If alpr_id >= 0 Then Me._engine.shutdown(alpr_id)
             ' Every failure in this method surfaces as VaxAlprException code 5 carrying the
             ' inner message, including a negative instance id or iSpeed error.
             Throw New VaxAlprException(5, exc.Message)

@@ -137,6 +137,7 @@ Public Class ConfigDoc
             ms.Position = 0
 
             Dim formatter As New BinaryFormatter()
+            formatter.Binder = New ArchiveBinder()
             retVal = formatter.Deserialize(ms)
 
             If retVal.VideoAnalytics.FilterByVehicleDirection = 0 Then
@@ -155,6 +156,27 @@ Public Class ConfigDoc
 
         Return retVal
     End Function
+
+    ''' <summary>
+    ''' Lets the formatter build only what a setup archive holds: this program's own classes, enums,
+    ''' primitives, strings, colours and points, and arrays and lists of them.
+    ''' </summary>
+    Private Class ArchiveBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName, True)
+            If Not IsArchiveType(t) Then Throw New System.Runtime.Serialization.SerializationException("Unexpected type " & typeName)
+            Return t
+        End Function
+
+        Private Shared Function IsArchiveType(ByVal t As Type) As Boolean
+            If t.IsArray Then Return IsArchiveType(t.GetElementType())
+            If t.IsGenericType AndAlso t.GetGenericTypeDefinition() Is GetType(List(Of )) Then Return IsArchiveType(t.GetGenericArguments()(0))
+            Return t.Assembly Is GetType(ConfigDoc).Assembly OrElse t.IsEnum OrElse t.IsPrimitive OrElse t Is GetType(String) OrElse
+                t Is GetType(Color) OrElse t Is GetType(PointF)
+        End Function
+    End Class
 
     Public Overloads Function Equals(ByVal other As ConfigDoc) As Boolean Implements IEquatable(Of ConfigDoc).Equals
         'compare

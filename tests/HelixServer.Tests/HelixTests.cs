@@ -42,7 +42,7 @@ namespace HelixServer.Tests
         {
             Assert.Equal("helix6", TestDb.Scalar("postgres", "SELECT pg_get_userbyid(datdba)::text FROM pg_database WHERE datname = '" + HelixHost.HelixDb + "'"));
             Assert.Equal(50L, TestDb.Scalar(HelixHost.HelixDb, "SELECT MAX(\"Version\") FROM \"VersionInfo\""));
-            Assert.Equal("admin/" + Security.SHA256Hash("admin") + "/[\"Admin\"]", TestDb.Scalar(HelixHost.HelixDb, "SELECT \"Username\"||'/'||\"Password\"||'/'||\"Claims\" FROM \"Users\" WHERE \"Id\" = 1"));
+            Assert.Equal("admin/false/[\"Admin\"]", TestDb.Scalar(HelixHost.HelixDb, "SELECT \"Username\"||'/'||(\"Password\" = '" + Security.SHA256Hash("admin") + "')::text||'/'||\"Claims\" FROM \"Users\" WHERE \"Id\" = 1"));
             Assert.Equal("Always,First seven days of each month,Office", TestDb.Scalar(HelixHost.HelixDb, "SELECT string_agg(\"Description\", ',' ORDER BY \"Description\") FROM \"TimeFrames\" WHERE \"Id\" <= 3"));
             Assert.Equal(2L, TestDb.Scalar(HelixHost.HelixDb, "SELECT COUNT(*) FROM \"AuthExpressions\" WHERE \"Description\" LIKE 'Plate number is %'"));
             Assert.Equal("Environment 1/1,Reader 1/0,Reader 2/0", TestDb.Scalar(HelixHost.HelixDb, "SELECT string_agg(c.\"Name\"||'/'||c.\"Type\", ',' ORDER BY c.\"Name\") FROM \"Cameras\" c JOIN \"Zones\" z ON z.\"Id\" = c.\"ZoneId\" WHERE z.\"Name\" = 'Default zone'"));
@@ -149,6 +149,12 @@ namespace HelixServer.Tests
             });
             user = await users.GetAsync(user.Id);
             Assert.Equal("operator/OP-7/push-key/d1", user.Username + "/" + user.UserId + "/" + user.PushbulletApikey + "/" + user.PushbulletSelectedDevices.Single().iden);
+
+            // Salted: the same password is stored under another hash, and a stored unsalted SHA-256 still logs in.
+            var other = await users.AddAsync(new User { Username = "Other", Password = "secret", Claims = new List<string>(), Language = "en" });
+            Assert.NotEqual(user.Password, (await users.GetAsync(other.Id)).Password);
+            TestDb.Scalar(HelixHost.HelixDb, "UPDATE \"Users\" SET \"Password\" = '" + Security.SHA256Hash("secret") + "' WHERE \"Id\" = " + other.Id);
+            Assert.NotNull(await users.LoginUserAsync("other", "secret"));
 
             Assert.Null(await users.LoginUserAsync("operator", "wrong"));
             var logged = await users.LoginUserAsync("OPERATOR", "secret");

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Security.Cryptography;
 using System.Threading.Tasks;
 using NLog;
 using Pelrarix.Common.Disk;
@@ -47,7 +48,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
             {
                 Identifier = Guid.NewGuid(),
                 Username = user.Username.ToLowerInvariant(),
-                Password = Core.Security.SHA256Hash(user.Password),
+                Password = HashPassword(user.Password),
                 PasswordExpirationDate = DateTime.Now,
                 ApiKey = Guid.NewGuid().ToString().Replace("-", ""),
                 Claims = user.Claims,
@@ -86,7 +87,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
             else
             {
                 user.PasswordExpirationDate = DateTime.Now.AddDays(_configService.PasswordExpirationDays);
-                user.Password = Core.Security.SHA256Hash(user.Password);
+                user.Password = HashPassword(user.Password);
             }
 
             var DbUser = await _repo.UpdateAsync(user).ConfigureAwait(false);
@@ -95,6 +96,29 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
             _eventAggregator.PublishEvent(new UsersRightsModifiedEvent(new List<int> { user.Id }));
             return user;
         }        
+
+        /// <summary>A salted PBKDF2 hash of the password, stored as "iterations:salt:hash" (Base64).</summary>
+        private static string HashPassword(string password)
+        {
+            var salt = new byte[16];
+            using (var random = RandomNumberGenerator.Create()) random.GetBytes(salt);
+            return HashPassword(password, salt, 10000);
+        }
+
+        private static string HashPassword(string password, byte[] salt, int iterations)
+        {
+            using (var pbkdf2 = new Rfc2898DeriveBytes(password, salt, iterations, HashAlgorithmName.SHA256))
+                return iterations + ":" + Convert.ToBase64String(salt) + ":" + Convert.ToBase64String(pbkdf2.GetBytes(32));
+        }
+
+        /// <summary>Also takes the unsalted SHA-256 hashes that earlier versions stored.</summary>
+        private static bool PasswordMatches(string stored, string password)
+        {
+            var parts = stored.Split(':');
+            if (parts.Length != 3)
+                return stored == Core.Security.SHA256Hash(password);
+            return stored == HashPassword(password, Convert.FromBase64String(parts[1]), int.Parse(parts[0]));
+        }
 
         public async Task<User> LoginUserAsync(string username, string password)
         {
@@ -108,7 +132,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
                     return null; //disabled...
             }
                        
-            if (hUser.Password == Core.Security.SHA256Hash(password))
+            if (PasswordMatches(hUser.Password, password))
             {                
                 hUser.WrongLoginCount = 0;                
                 hUser.DisabledUntil = null;

@@ -427,14 +427,22 @@ Friend Class VxImageOperations
     End Function
 
     ''' <summary>
-    ''' The scratch buffer is sized as raw RGB, and the native encoder returns how many bytes it
-    ''' wrote. Only that prefix is copied into the returned array.
+    ''' Room for the JPEG of a width x height image: its raw RGB size, padded to whole 16 x 16
+    ''' blocks, and the headers, which alone outgrow a small image.
+    ''' </summary>
+    Private Shared Function JpegBufferSize(ByVal width As Int32, ByVal height As Int32) As Int32
+        Return 3 * (((width + 15) \ 16) * 16) * (((height + 15) \ 16) * 16) + 2048
+    End Function
+
+    ''' <summary>
+    ''' The scratch buffer is sized by JpegBufferSize, and the native encoder returns how many bytes
+    ''' it wrote. Only that prefix is copied into the returned array.
     ''' </summary>
     Public Shared Function RGBToJPEG(ByVal rgb_bytes As Byte(),
                                      ByVal width As Int32, ByVal height As Int32, ByVal quality As Int32) As Byte()
         If rgb_bytes Is Nothing = False Then
             Dim num_bytes As Int32 = 0
-            Dim buffer(3 * width * height) As Byte
+            Dim buffer(JpegBufferSize(width, height)) As Byte
 
             num_bytes = vtConvertRgbToJpeg(rgb_bytes, width, height, quality, buffer)
 
@@ -481,14 +489,14 @@ Friend Class VxImageOperations
     End Function
 
     ''' <summary>
-    ''' Encodes YUY2 straight to JPEG without an RGB step. The scratch buffer is sized as for RGB,
-    ''' and the output is trimmed to the returned length.
+    ''' Encodes YUY2 straight to JPEG without an RGB step. The scratch buffer is sized by
+    ''' JpegBufferSize, and the output is trimmed to the returned length.
     ''' </summary>
     Public Shared Function YUY2toJPEG(ByVal yuv As Byte(),
                                       ByVal width As Int32, ByVal height As Int32, ByVal quality As Int32) As Byte()
         If yuv Is Nothing = False Then
             Dim num_bytes As Int32 = 0
-            Dim buffer(3 * width * height) As Byte
+            Dim buffer(JpegBufferSize(width, height)) As Byte
 
             num_bytes = vtConvertYUY2ToJpeg(yuv, width, height, quality, buffer)
 
@@ -570,7 +578,7 @@ Friend Class VxImageOperations
     Public Shared Function GrayscaleToJPEG(ByVal img_8bpp As Byte(),
                                            ByVal width As Int32, ByVal height As Int32, ByVal quality As Int32) As Byte()
         If img_8bpp Is Nothing = False Then
-            Dim buffer(3 * width * height) As Byte
+            Dim buffer(JpegBufferSize(width, height)) As Byte
 
             Dim num_bytes As Int32 = vtGrayScaleToJPEG(img_8bpp, width, height,
                                                        quality, buffer)

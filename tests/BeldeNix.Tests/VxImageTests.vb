@@ -154,6 +154,11 @@ Public Class VxImageTests
         Assert.True(gray_jpeg.IsGrayScale())
         AssertQuadrants(gray_jpeg, 8, luma)
 
+        ' A 2 x 2 image at quality 100, whose JPEG headers alone outgrow its raw size, still encodes.
+        Dim tiny = VxImage.vxCreateFromRGB(Pattern().Take(12).ToArray(), 2, 2, 3, False, 100, JPEG)
+        Assert.Equal({2, 2}, {tiny.Width, tiny.Height})
+        Assert.Equal(JPEG, tiny.ConvertTo(GRAY8).ConvertTo(JPEG, 100).GetImageType)
+
         Using bmp = rgb_image.CreateBitmapWrapper()
             Assert.Equal(Color.Blue.ToArgb(), bmp.GetPixel(W - 1, 0).ToArgb())
             Assert.Equal(Color.Lime.ToArgb(), bmp.GetPixel(0, H - 1).ToArgb())

@@ -2,7 +2,8 @@
  * Built into libvximage.so. "RGB" is packed R,G,B bytes, top-down rows without padding; every
  * destination buffer is allocated by the caller. JPEG work goes to libjpeg.
  * Functions returning a status give 0 on success and -1 on failure; encoders return the number
- * of bytes written, 0 when the JPEG does not fit the caller's buffer of 3*w*h+1 bytes. */
+ * of bytes written, 0 when the JPEG does not fit the caller's buffer of 3*W*H+2048 bytes, W and H
+ * rounded up to whole 16-pixel blocks (JpegBufferSize). */
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -51,7 +52,7 @@ static int encode(const uint8_t *src, int w, int h, int n, int quality, uint8_t 
     }
     jpeg_finish_compress(&c);
     jpeg_destroy_compress(&c);
-    if (size <= 3UL * w * h + 1) {
+    if (size <= 3UL * ((w + 15) / 16 * 16) * ((h + 15) / 16 * 16) + 2048) {
         memcpy(dst, out, size);
         result = (int)size;
     }

@@ -305,8 +305,9 @@ Friend Class ThreadAlprAsynchro
         ' Read once, so a mode change in the configuration takes effect only when the thread is
         ' restarted.
         Dim synchro_mode As AlprConfigDoc.EnumSynchroMode = GetCfg.AlprSynchroMode
-        If (synchro_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_SIGNALED) Then
-            ' In signaled-only mode motion detection stays off for the whole run.
+        If (synchro_mode = AlprConfigDoc.EnumSynchroMode.SYNCHRO_SIGNALED) And Me._bRunning Then
+            ' In signaled-only mode motion detection stays off for the whole run. A failed
+            ' initialisation has no run, and may have no process object.
             _alprProcess.ForceMotionDetectionOff = True
         End If
         ' Set even when initialisation failed. Waiters must check IsRunning or GetThreadExitCode.

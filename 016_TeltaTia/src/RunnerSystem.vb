@@ -469,6 +469,8 @@ Friend Class RunnerSystem
                 AddLog(VaxLogLevel.LOG_DEBUG, "Video Runner thread initialized OK ")
             Next
         Catch ex As ZalvinorVideoException
+            ' The video threads already running are stopped before returning False.
+            Call ShutdownVideoThread()
             AddLog(VaxLogLevel.LOG_ERROR, "Runner thread initialization failed: " + ex.Message)
             AddLog(VaxLogLevel.LOG_ERROR, "STACK TRACE: " + ex.StackTrace)
             Return False

@@ -72,6 +72,10 @@ namespace Pelrarix.Core.Datastore.Migration
             Alter.Table("VaxALPR_Arquero")
                 .AddColumn("PlateReaderId").AsInt32().NotNullable().WithDefaultValue(0);
             Execute.WithConnection(UpdatePlateReadersArquero);
+            // An Arquero reader that has no plate reader yet gets one, which keeps its buffers.
+            Execute.Sql("INSERT INTO \"PlateReader\" (\"Id\",\"Prebuffer\",\"Postbuffer\",\"EnvironmentImagesNumber\") " +
+                "SELECT \"VaxID\",MAX(\"Prebuffer\"),MAX(\"Postbuffer\"),MAX(\"EnvironmentImagesNumber\") FROM \"VaxALPR_Arquero\" " +
+                "WHERE \"VaxID\" NOT IN (SELECT \"Id\" FROM \"PlateReader\") GROUP BY \"VaxID\"");
             Delete.Column("VaxID").FromTable("VaxALPR_Arquero");
             Delete.Column("Prebuffer").FromTable("VaxALPR_Arquero");
             Delete.Column("Postbuffer").FromTable("VaxALPR_Arquero");

@@ -351,13 +351,17 @@ Public Class MainForm
         ' Show the SaveFileDialog object. Here we can assume the file is saved
         ' on the selected directory unless other measures show an error.
         If saveas_dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _config.ConfigFileName = saveas_dialog.FileName
-            File.WriteAllBytes(_config.ConfigFileName, ConfigDoc.Serialize(_config))
-            _bMustSave = False  ' File is saved
-            ret_val = True
+            Try
+                _config.ConfigFileName = saveas_dialog.FileName
+                File.WriteAllBytes(_config.ConfigFileName, ConfigDoc.Serialize(_config))
+                _bMustSave = False  ' File is saved
+                ret_val = True
 
-            ' Update export file
-            ExportToVaxALPRFile(FuncsGlobal.GetExportFileNameFromAlprFile(_config.ConfigFileName))
+                ' Update export file
+                ExportToVaxALPRFile(FuncsGlobal.GetExportFileNameFromAlprFile(_config.ConfigFileName))
+            Catch ex As Exception
+                MsgBox("Cannot save file: " + ex.Message, vbExclamation)
+            End Try
         End If
 
         update_file_name_label()
@@ -382,23 +386,25 @@ Public Class MainForm
             update_file_name_label()
             ' Load configuration from disk
             Dim data() As Byte = File.ReadAllBytes(file_name)
+            Dim loaded As ConfigDoc
 
             If data IsNot Nothing Then
-                _config = ConfigDoc.Deserialize(data)
+                loaded = ConfigDoc.Deserialize(data)
             Else
                 Throw New Exception("Cannot load file: " + Path.GetFileName(file_name))
             End If
+
+            ' A file with the wrong file code is rejected here, before it replaces _config or is
+            ' saved.
+            If loaded.GetFileCode <> ConfigDoc.VAXALPR_LITE_FILE_ID Then
+                Throw New Exception("Cannot load file: Invalid EvroNor Plates Setup archive")
+            End If
+            _config = loaded
 
             ' Put the currently loaded file on the CID file name
             If file_name <> _config.ConfigFileName Then
                 _config.ConfigFileName = file_name
                 SaveFile()
-            End If
-
-            ' A file with the wrong file code is rejected here. _config has already been replaced
-            ' by then.
-            If _config.GetFileCode <> ConfigDoc.VAXALPR_LITE_FILE_ID Then
-                Throw New Exception("Cannot load file: Invalid EvroNor Plates Setup archive")
             End If
 
             ' A freshly loaded file starts unmodified.

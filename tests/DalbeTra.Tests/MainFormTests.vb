@@ -62,6 +62,31 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub AFileWithTheWrongCodeIsRefusedBeforeItIsTakenSavedOrExported()
+        Dim file = Program.TempFile("wrongcode.alpr")
+        Dim wrong As New ConfigDoc() With {.ConfigFileName = "elsewhere.alpr"}
+        Ui.Set(wrong, "_fileCode", 1)
+        Dim bytes = ConfigDoc.Serialize(wrong)
+        IO.File.WriteAllBytes(file, bytes)
+        Using dialogs As New Dialogs(DialogResult.Yes, Sub(d) Ui.ChooseFile(d, file)), form = Program.Start()
+            Dim before = Ui.Get(form, "_config")
+            Ui.Click(form, "ButtonLoad_Click")
+            Assert.Contains("Cannot load file: Invalid EvroNor Plates Setup archive", dialogs.Messages)
+            Assert.Same(before, Ui.Get(form, "_config"))
+            Assert.Equal(bytes, IO.File.ReadAllBytes(file))
+            Assert.False(IO.File.Exists(Path.ChangeExtension(file, ".txt")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsToAFolderThatCannotBeWrittenSaysSo()
+        Using dialogs As New Dialogs(DialogResult.Yes, Sub(d) Ui.ChooseFile(d, "/proc/blocked.alpr")), form = Program.Start()
+            Ui.Click(form, "ButtonSaveAs_Click")
+            Assert.Contains(dialogs.Messages, Function(m) m.StartsWith("Cannot save file: "))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ACloneHasItsOwnVideoSources()
         Dim config = Program.FullSetup()
         Dim copy = CType(config.Clone(), ConfigDoc)

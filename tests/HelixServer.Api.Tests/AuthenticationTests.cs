@@ -59,6 +59,13 @@ namespace HelixServer.Api.Tests
             var cookie = Cookie(login);
             Assert.StartsWith("_ncfa=", cookie);
             Assert.Equal(HttpStatusCode.OK, await ZonesWithCookie(cookie));
+            // Saving one's own profile without a new password keeps the session.
+            using (var client = _host.Client())
+            {
+                client.DefaultRequestHeaders.Add("Cookie", cookie);
+                await client.Send(HttpMethod.Put, "api/user/1", new { id = 1, username = "admin", claims = new[] { "Admin" }, language = "en" }, HttpStatusCode.Accepted);
+            }
+            Assert.Equal(HttpStatusCode.OK, await ZonesWithCookie(cookie));
 
             using (var client = _host.Client())
             {

@@ -83,6 +83,7 @@ namespace Pelrarix.plugin.HelixServer.Services.Authentication
             {
                 user.PasswordExpirationDate = OldUser.PasswordExpirationDate;
                 user.Password = OldUser.Password;
+                user.Cookie = OldUser.Cookie; //keep the user's session
             }
             else
             {

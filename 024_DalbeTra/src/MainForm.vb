@@ -247,7 +247,12 @@ Public Class MainForm
                                 LBPlates.Items.RemoveAt(0)
                             End If
 
-                            _records.add_new(plates.Item(i), _config)
+                            Try
+                                _records.add_new(plates.Item(i), _config)
+                            Catch ex As Exception
+                                ' The read is already in _records, so it is still listed below.
+                                MsgBox("Cannot save results: " + ex.Message, vbExclamation)
+                            End Try
 
                             ' Date takes ticks of 100 ns, so multiplying by 10000 treats TimeStamp
                             ' as milliseconds counted from 1 Jan 0001. For example, 1000 ms

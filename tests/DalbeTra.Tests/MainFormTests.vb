@@ -175,6 +175,13 @@ Public Class MainFormTests
                 Ui.Click(form, "ButtonClearHistory_Click")
                 Assert.Empty(plates.Items)
                 Assert.Equal("", Label(form, "LabelPlateNumber"))
+
+                ' A results folder that cannot be written is reported, and the plate is still listed.
+                config.ResultsPublish.ResultsDirectory = "/proc/live"
+                camera.Show(Sub(g) PlateCode.Draw(g, "7777XYZ", 60, 80, 6))
+                Assert.True(Ui.WaitFor(Function() plates.Items.Count > 0), String.Join(" | ", dialogs.Messages))
+                Assert.Contains(dialogs.Messages, Function(m) m.StartsWith("Cannot save results: "))
+                Assert.Equal("7777XYZ", Label(form, "LabelPlateNumber"))
             Finally
                 Ui.Click(form, "ButtonStartStop_Click")
             End Try
